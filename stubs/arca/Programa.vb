@@ -1,0 +1,4 @@
+Module Programa
+    Sub Main()
+    End Sub
+End Module

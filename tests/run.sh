@@ -1,0 +1,30 @@
+#!/bin/bash
+# Builds everything and runs all tests: starts MariaDB on 127.0.0.1 with a fresh modfiscal
+# database, the ARCA stand-in (stubs/arca) on 127.0.0.1:18080, and the tests under Xvfb.
+set -e
+cd "$(dirname "$0")/.."
+export MONO_IOMAP=all
+
+if ! mysqladmin ping --silent 2>/dev/null; then
+  mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld 2>/dev/null || true
+  [ -d /var/lib/mysql/mysql ] || mysql_install_db --user=mysql >/dev/null
+  (mysqld_safe --bind-address=127.0.0.1 >/dev/null 2>&1 &)
+  for i in $(seq 60); do mysqladmin ping --silent 2>/dev/null && break; sleep 1; done
+fi
+mysql -uroot <<'SQL'
+DROP DATABASE IF EXISTS modfiscal;
+CREATE DATABASE modfiscal CHARACTER SET utf8mb4;
+CREATE USER IF NOT EXISTS 'modfiscal'@'127.0.0.1' IDENTIFIED BY 'modfiscal';
+CREATE USER IF NOT EXISTS 'modfiscal'@'localhost' IDENTIFIED BY 'modfiscal';
+GRANT ALL ON modfiscal.* TO 'modfiscal'@'127.0.0.1';
+GRANT ALL ON modfiscal.* TO 'modfiscal'@'localhost';
+SQL
+[ -f modEntities/schema.sql ] && mysql -uroot modfiscal < modEntities/schema.sql
+
+dotnet build modFiscal.sln -v q -nologo
+
+mono stubs/arca/bin/Debug/net48/arca.exe 18080 > /tmp/arca-stub.log 2>&1 &
+ARCA=$!
+trap 'kill $ARCA 2>/dev/null' EXIT
+
+xvfb-run -a dotnet test tests/modFiscal.Tests.vbproj --no-build -v q --logger "console;verbosity=normal"
