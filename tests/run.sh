@@ -23,6 +23,14 @@ SQL
 
 dotnet build modFiscal.sln -v q -nologo
 
+# The company's test certificate for the WSAA login (no password), as a file the tests read.
+export MODFISCAL_CERT_DIR="${TMPDIR:-/tmp}/modfiscal-cert"
+mkdir -p "$MODFISCAL_CERT_DIR" "$HOME/Desktop"
+openssl req -x509 -newkey rsa:2048 -nodes -days 30 -subj "/CN=modfiscal/serialNumber=CUIT 20123456786" \
+  -keyout "$MODFISCAL_CERT_DIR/cert.key" -out "$MODFISCAL_CERT_DIR/cert.crt" 2>/dev/null
+openssl pkcs12 -export -in "$MODFISCAL_CERT_DIR/cert.crt" -inkey "$MODFISCAL_CERT_DIR/cert.key" -passout pass: \
+  -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1 -out "$MODFISCAL_CERT_DIR/cert.p12"
+
 mono stubs/arca/bin/Debug/net48/arca.exe 18080 > /tmp/arca-stub.log 2>&1 &
 ARCA=$!
 trap 'kill $ARCA 2>/dev/null' EXIT
