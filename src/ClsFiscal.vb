@@ -644,7 +644,7 @@ Public Class ClsFiscal
                 ' Initialization is retried no more than about once a minute per point of
                 ' sale. A point of sale with no stored time, or a time of Nothing, is tried
                 ' immediately.
-                If getHoraInicializacion(PtoVtaFiscal.pto_vta_id) Is Nothing OrElse DateDiff(DateInterval.Minute, getHoraInicializacion(PtoVtaFiscal.pto_vta_id), Now) >= 1 Then
+                If getHoraInicializacion(PtoVtaFiscal.pto_vta_id) Is Nothing OrElse DateDiff(DateInterval.Minute, getHoraInicializacion(PtoVtaFiscal.pto_vta_id).Value, Now) >= 1 Then
                     Inicializar(PtoVtaFiscal)
                     setHoraInicializacion(PtoVtaFiscal.pto_vta_id, Now)
                 End If

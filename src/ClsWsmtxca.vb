@@ -22,8 +22,8 @@ Public Class ClsWsmtxca
             _objAuthType = New wsmtxcaServicio.AuthRequestType()
             ' The CUIT has its dashes removed before CLng. A non-numeric value throws.
             _objAuthType.cuitRepresentada = CLng(ClsVariablesSesion.Instancia.Empresa.cuit.Replace("-", ""))
-            _objAuthType.sign = objWsaa.Sign
-            _objAuthType.token = objWsaa.Token
+            _objAuthType.sign = LoginTicket.Instancia.Sign
+            _objAuthType.token = LoginTicket.Instancia.Token
 
         Catch ex As Exception
             ' Only the message reaches the caller.
@@ -202,7 +202,7 @@ Public Class ClsWsmtxca
             Dim subtotalesPorAlicuota =
                 (From d In CType(_iFiscal.lstLineasFactura, IList)
                  Group By iva = d.iva
-                     Into Group, imp = Sum(d.TotIvaPeso - d.TotIvaBonif)
+                     Into Group, imp = Sum(CDec(d.TotIvaPeso - d.TotIvaBonif))
                  Where iva <> 0
                  Select iva = Group.First.iva, imp).ToList
 

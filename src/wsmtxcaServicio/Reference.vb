@@ -1176,4 +1176,1271 @@ Namespace wsmtxcaServicio
             End Set
         End Property
     End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.8.9032.0"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://impl.service.wsmtxca.afip.gov.ar/service/")>  _
+    Partial Public Class AuthRequestType
+        
+        ''' <summary>
+        ''' The WSAA ticket's token and sign, and the CUIT the vouchers are issued for.
+        ''' </summary>
+        Private tokenField As String
+        
+        Private signField As String
+        
+        Private cuitRepresentadaField As Long
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property token() As String
+            Get
+                Return Me.tokenField
+            End Get
+            Set
+                Me.tokenField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property sign() As String
+            Get
+                Return Me.signField
+            End Get
+            Set
+                Me.signField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property cuitRepresentada() As Long
+            Get
+                Return Me.cuitRepresentadaField
+            End Get
+            Set
+                Me.cuitRepresentadaField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.8.9032.0"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://impl.service.wsmtxca.afip.gov.ar/service/")>  _
+    Partial Public Class ComprobanteType
+        
+        ''' <summary>
+        ''' One voucher, with the elements this library sends, in the order of the WSMTXCA schema.
+        ''' Optional elements go out only while their Specified flag is True; dates carry only the day.
+        ''' </summary>
+        Private codigoTipoComprobanteField As Short
+        
+        Private numeroPuntoVentaField As Integer
+        
+        Private numeroComprobanteField As Long
+        
+        Private fechaEmisionField As Date
+        
+        Private fechaEmisionFieldSpecified As Boolean
+        
+        Private codigoTipoDocumentoField As Short
+        
+        Private codigoTipoDocumentoFieldSpecified As Boolean
+        
+        Private numeroDocumentoField As Long
+        
+        Private numeroDocumentoFieldSpecified As Boolean
+        
+        Private importeGravadoField As Decimal
+        
+        Private importeGravadoFieldSpecified As Boolean
+        
+        Private importeNoGravadoField As Decimal
+        
+        Private importeNoGravadoFieldSpecified As Boolean
+        
+        Private importeExentoField As Decimal
+        
+        Private importeExentoFieldSpecified As Boolean
+        
+        Private importeSubtotalField As Decimal
+        
+        Private importeOtrosTributosField As Decimal
+        
+        Private importeOtrosTributosFieldSpecified As Boolean
+        
+        Private importeTotalField As Decimal
+        
+        Private codigoMonedaField As String
+        
+        Private cotizacionMonedaField As Decimal
+        
+        Private observacionesField As String
+        
+        Private codigoConceptoField As Short
+        
+        Private fechaServicioDesdeField As Date
+        
+        Private fechaServicioDesdeFieldSpecified As Boolean
+        
+        Private fechaServicioHastaField As Date
+        
+        Private fechaServicioHastaFieldSpecified As Boolean
+        
+        Private fechaVencimientoPagoField As Date
+        
+        Private fechaVencimientoPagoFieldSpecified As Boolean
+        
+        Private arrayOtrosTributosField As OtroTributoType()
+        
+        Private arrayItemsField As ItemType()
+        
+        Private arraySubtotalesIVAField As SubtotalIVAType()
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property codigoTipoComprobante() As Short
+            Get
+                Return Me.codigoTipoComprobanteField
+            End Get
+            Set
+                Me.codigoTipoComprobanteField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property numeroPuntoVenta() As Integer
+            Get
+                Return Me.numeroPuntoVentaField
+            End Get
+            Set
+                Me.numeroPuntoVentaField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property numeroComprobante() As Long
+            Get
+                Return Me.numeroComprobanteField
+            End Get
+            Set
+                Me.numeroComprobanteField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date")>  _
+        Public Property fechaEmision() As Date
+            Get
+                Return Me.fechaEmisionField
+            End Get
+            Set
+                Me.fechaEmisionField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property fechaEmisionSpecified() As Boolean
+            Get
+                Return Me.fechaEmisionFieldSpecified
+            End Get
+            Set
+                Me.fechaEmisionFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property codigoTipoDocumento() As Short
+            Get
+                Return Me.codigoTipoDocumentoField
+            End Get
+            Set
+                Me.codigoTipoDocumentoField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property codigoTipoDocumentoSpecified() As Boolean
+            Get
+                Return Me.codigoTipoDocumentoFieldSpecified
+            End Get
+            Set
+                Me.codigoTipoDocumentoFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property numeroDocumento() As Long
+            Get
+                Return Me.numeroDocumentoField
+            End Get
+            Set
+                Me.numeroDocumentoField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property numeroDocumentoSpecified() As Boolean
+            Get
+                Return Me.numeroDocumentoFieldSpecified
+            End Get
+            Set
+                Me.numeroDocumentoFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property importeGravado() As Decimal
+            Get
+                Return Me.importeGravadoField
+            End Get
+            Set
+                Me.importeGravadoField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property importeGravadoSpecified() As Boolean
+            Get
+                Return Me.importeGravadoFieldSpecified
+            End Get
+            Set
+                Me.importeGravadoFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property importeNoGravado() As Decimal
+            Get
+                Return Me.importeNoGravadoField
+            End Get
+            Set
+                Me.importeNoGravadoField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property importeNoGravadoSpecified() As Boolean
+            Get
+                Return Me.importeNoGravadoFieldSpecified
+            End Get
+            Set
+                Me.importeNoGravadoFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property importeExento() As Decimal
+            Get
+                Return Me.importeExentoField
+            End Get
+            Set
+                Me.importeExentoField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property importeExentoSpecified() As Boolean
+            Get
+                Return Me.importeExentoFieldSpecified
+            End Get
+            Set
+                Me.importeExentoFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property importeSubtotal() As Decimal
+            Get
+                Return Me.importeSubtotalField
+            End Get
+            Set
+                Me.importeSubtotalField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property importeOtrosTributos() As Decimal
+            Get
+                Return Me.importeOtrosTributosField
+            End Get
+            Set
+                Me.importeOtrosTributosField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property importeOtrosTributosSpecified() As Boolean
+            Get
+                Return Me.importeOtrosTributosFieldSpecified
+            End Get
+            Set
+                Me.importeOtrosTributosFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property importeTotal() As Decimal
+            Get
+                Return Me.importeTotalField
+            End Get
+            Set
+                Me.importeTotalField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property codigoMoneda() As String
+            Get
+                Return Me.codigoMonedaField
+            End Get
+            Set
+                Me.codigoMonedaField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property cotizacionMoneda() As Decimal
+            Get
+                Return Me.cotizacionMonedaField
+            End Get
+            Set
+                Me.cotizacionMonedaField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property observaciones() As String
+            Get
+                Return Me.observacionesField
+            End Get
+            Set
+                Me.observacionesField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public Property codigoConcepto() As Short
+            Get
+                Return Me.codigoConceptoField
+            End Get
+            Set
+                Me.codigoConceptoField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date")>  _
+        Public Property fechaServicioDesde() As Date
+            Get
+                Return Me.fechaServicioDesdeField
+            End Get
+            Set
+                Me.fechaServicioDesdeField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property fechaServicioDesdeSpecified() As Boolean
+            Get
+                Return Me.fechaServicioDesdeFieldSpecified
+            End Get
+            Set
+                Me.fechaServicioDesdeFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date")>  _
+        Public Property fechaServicioHasta() As Date
+            Get
+                Return Me.fechaServicioHastaField
+            End Get
+            Set
+                Me.fechaServicioHastaField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property fechaServicioHastaSpecified() As Boolean
+            Get
+                Return Me.fechaServicioHastaFieldSpecified
+            End Get
+            Set
+                Me.fechaServicioHastaFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, DataType:="date")>  _
+        Public Property fechaVencimientoPago() As Date
+            Get
+                Return Me.fechaVencimientoPagoField
+            End Get
+            Set
+                Me.fechaVencimientoPagoField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property fechaVencimientoPagoSpecified() As Boolean
+            Get
+                Return Me.fechaVencimientoPagoFieldSpecified
+            End Get
+            Set
+                Me.fechaVencimientoPagoFieldSpecified = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlArrayAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified),  _
+         System.Xml.Serialization.XmlArrayItemAttribute("otroTributo", Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, IsNullable:=false)>  _
+        Public Property arrayOtrosTributos() As OtroTributoType()
+            Get
+                Return Me.arrayOtrosTributosField
+            End Get
+            Set
+                Me.arrayOtrosTributosField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlArrayAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified),  _
+         System.Xml.Serialization.XmlArrayItemAttribute("item", Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, IsNullable:=false)>  _
+        Public Property arrayItems() As ItemType()
+            Get
+                Return Me.arrayItemsField
+            End Get
+            Set
+                Me.arrayItemsField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlArrayAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified),  _
+         System.Xml.Serialization.XmlArrayItemAttribute("subtotalIVA", Form:=System.Xml.Schema.XmlSchemaForm.Unqualified, IsNullable:=false)>  _
+        Public Property arraySubtotalesIVA() As SubtotalIVAType()
+            Get
+                Return Me.arraySubtotalesIVAField
+            End Get
+            Set
+                Me.arraySubtotalesIVAField = value
+            End Set
+        End Property
+    End Class
+    
+    ''' <summary>
+    ''' Only named by the CAEA operations, which this library does not call: no member is read,
+    ''' so none is declared and the answer's children are skipped.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.8.9032.0"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://impl.service.wsmtxca.afip.gov.ar/service/")>  _
+    Partial Public Class CAEAResponseType
+    End Class
+    
+    ''' <summary>
+    ''' A approved, O approved with observations, R rejected.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.8.9032.0"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://impl.service.wsmtxca.afip.gov.ar/service/")>  _
+    Public Enum ResultadoSimpleType
+        A
+        
+        O
+        
+        R
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.8.9032.0"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://impl.service.wsmtxca.afip.gov.ar/service/")>  _
+    Public Enum SiNoSimpleType
+        S
+        
+        N
+    End Enum
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub dummyCompletedEventHandler(ByVal sender As Object, ByVal e As dummyCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class dummyCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As DummyResponseType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),DummyResponseType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub autorizarComprobanteCompletedEventHandler(ByVal sender As Object, ByVal e As autorizarComprobanteCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class autorizarComprobanteCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As ResultadoSimpleType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),ResultadoSimpleType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property comprobanteResponse() As ComprobanteCAEResponseType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),ComprobanteCAEResponseType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayObservaciones() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(3),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(4),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub solicitarCAEACompletedEventHandler(ByVal sender As Object, ByVal e As solicitarCAEACompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class solicitarCAEACompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As CAEAResponseType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),CAEAResponseType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub informarComprobanteCAEACompletedEventHandler(ByVal sender As Object, ByVal e As informarComprobanteCAEACompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class informarComprobanteCAEACompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As ResultadoSimpleType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),ResultadoSimpleType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property fechaProceso() As Date
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),Date)
+            End Get
+        End Property
+        
+        Public ReadOnly Property comprobanteCAEAResponse() As ComprobanteCAEAResponseType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),ComprobanteCAEAResponseType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayObservaciones() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(3),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(4),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(5),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarUltimoComprobanteAutorizadoCompletedEventHandler(ByVal sender As Object, ByVal e As consultarUltimoComprobanteAutorizadoCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class consultarUltimoComprobanteAutorizadoCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property numeroComprobante() As Long
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),Long)
+            End Get
+        End Property
+        
+        Public ReadOnly Property numeroComprobanteSpecified() As Boolean
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),Boolean)
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(3),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarComprobanteCompletedEventHandler(ByVal sender As Object, ByVal e As consultarComprobanteCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class consultarComprobanteCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As ComprobanteType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),ComprobanteType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayObservaciones() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(3),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarTiposComprobanteCompletedEventHandler(ByVal sender As Object, ByVal e As consultarTiposComprobanteCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarTiposDocumentoCompletedEventHandler(ByVal sender As Object, ByVal e As consultarTiposDocumentoCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarAlicuotasIVACompletedEventHandler(ByVal sender As Object, ByVal e As consultarAlicuotasIVACompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarCondicionesIVACompletedEventHandler(ByVal sender As Object, ByVal e As consultarCondicionesIVACompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarMonedasCompletedEventHandler(ByVal sender As Object, ByVal e As consultarMonedasCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarCotizacionMonedaCompletedEventHandler(ByVal sender As Object, ByVal e As consultarCotizacionMonedaCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarUnidadesMedidaCompletedEventHandler(ByVal sender As Object, ByVal e As consultarUnidadesMedidaCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarTiposTributoCompletedEventHandler(ByVal sender As Object, ByVal e As consultarTiposTributoCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarPuntosVentaCompletedEventHandler(ByVal sender As Object, ByVal e As consultarPuntosVentaCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class consultarPuntosVentaCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As PuntoVentaType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),PuntoVentaType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarPuntosVentaCAECompletedEventHandler(ByVal sender As Object, ByVal e As consultarPuntosVentaCAECompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class consultarPuntosVentaCAECompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As PuntoVentaType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),PuntoVentaType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarPuntosVentaCAEACompletedEventHandler(ByVal sender As Object, ByVal e As consultarPuntosVentaCAEACompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class consultarPuntosVentaCAEACompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As PuntoVentaType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),PuntoVentaType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub informarCAEANoUtilizadoCompletedEventHandler(ByVal sender As Object, ByVal e As informarCAEANoUtilizadoCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class informarCAEANoUtilizadoCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As ResultadoSimpleType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),ResultadoSimpleType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property CAEA() As Long
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),Long)
+            End Get
+        End Property
+        
+        Public ReadOnly Property fechaProceso() As Date
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),Date)
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(3),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(4),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub informarCAEANoUtilizadoPtoVtaCompletedEventHandler(ByVal sender As Object, ByVal e As informarCAEANoUtilizadoPtoVtaCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class informarCAEANoUtilizadoPtoVtaCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As ResultadoSimpleType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),ResultadoSimpleType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property CAEA() As Long
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),Long)
+            End Get
+        End Property
+        
+        Public ReadOnly Property numeroPuntoVenta() As Integer
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),Integer)
+            End Get
+        End Property
+        
+        Public ReadOnly Property fechaProceso() As Date
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(3),Date)
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(4),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(5),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarPtosVtaCAEANoInformadosCompletedEventHandler(ByVal sender As Object, ByVal e As consultarPtosVtaCAEANoInformadosCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class consultarPtosVtaCAEANoInformadosCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As PuntoVentaType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),PuntoVentaType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarCAEACompletedEventHandler(ByVal sender As Object, ByVal e As consultarCAEACompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class consultarCAEACompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As CAEAResponseType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),CAEAResponseType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarCAEAEntreFechasCompletedEventHandler(ByVal sender As Object, ByVal e As consultarCAEAEntreFechasCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class consultarCAEAEntreFechasCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As CAEAResponseType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),CAEAResponseType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub autorizarAjusteIVACompletedEventHandler(ByVal sender As Object, ByVal e As autorizarAjusteIVACompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class autorizarAjusteIVACompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As ResultadoSimpleType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),ResultadoSimpleType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property comprobanteResponse() As ComprobanteCAEResponseType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),ComprobanteCAEResponseType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayObservaciones() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(3),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(4),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub informarAjusteIVACAEACompletedEventHandler(ByVal sender As Object, ByVal e As informarAjusteIVACAEACompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class informarAjusteIVACAEACompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As ResultadoSimpleType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),ResultadoSimpleType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property fechaProceso() As Date
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),Date)
+            End Get
+        End Property
+        
+        Public ReadOnly Property comprobanteCAEAResponse() As ComprobanteCAEAResponseType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),ComprobanteCAEAResponseType)
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayObservaciones() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(3),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(4),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(5),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarTiposDatosAdicionalesCompletedEventHandler(ByVal sender As Object, ByVal e As consultarTiposDatosAdicionalesCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class consultarTiposDatosAdicionalesCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
+    Public Delegate Sub consultarActividadesVigentesCompletedEventHandler(ByVal sender As Object, ByVal e As consultarActividadesVigentesCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class consultarActividadesVigentesCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As ActividadVigenteType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),ActividadVigenteType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(1),CodigoDescripcionType())
+            End Get
+        End Property
+        
+        Public ReadOnly Property evento() As CodigoDescripcionType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(2),CodigoDescripcionType)
+            End Get
+        End Property
+    End Class
+
 End Namespace
