@@ -1,0 +1,79 @@
+Imports modEntities
+Imports System.Configuration
+Imports System.IO
+
+' The jobs share one session, one database and the printers' shared counters: one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Sample data for the job tests, set up the way the sales program does before calling the
+''' library: the session's company and branch, a point of sale, a client, an invoice with lines.
+''' </summary>
+Public Module Datos
+
+    ''' <summary>The company's certificate for the WSAA login, made by tests/run.sh.</summary>
+    Public ReadOnly Property RutaCertificado As String =
+        Path.Combine(If(Environment.GetEnvironmentVariable("MODFISCAL_CERT_DIR"), Path.Combine(Path.GetTempPath, "modfiscal-cert")), "cert.p12")
+
+    ''' <summary>The WSAA of the ARCA stand-in (test configuration).</summary>
+    Public ReadOnly Property UrlWsaa As String = ConfigurationManager.AppSettings("urlWsaa")
+
+    ''' <summary>
+    ''' Opens the session: company CUIT 20-12345678-6 with its certificate by file path. Mono's test
+    ''' host does not read the test configuration's applicationSettings into modFiscal's My.Settings
+    ''' (a program's own .exe.config is read), so they are copied in here.
+    ''' </summary>
+    Public Sub AbrirSesion()
+        Dim seccion = CType(ConfigurationManager.GetSection("applicationSettings/modFiscal.My.MySettings"), ClientSettingsSection)
+        Dim ajustes = GetType(modFiscal.ClsFiscal).Assembly.GetType("modFiscal.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        For Each ajuste As SettingElement In seccion.Settings
+            ajustes(ajuste.Name) = ajuste.Value.ValueXml.InnerText
+        Next
+        Dim empresa As New empresa With {.cuit = "20-12345678-6", .marca = "MODFISCAL PRUEBA"}
+        empresa.setAdicional("CERTIFICADO", RutaCertificado)
+        ClsVariablesSesion.Instancia.Empresa = empresa
+        ClsVariablesSesion.Instancia.Sucursal = New sucursal With {.Empresa = empresa, .Entidad = New entidad With {.apellido = "CASA CENTRAL"}}
+    End Sub
+
+    ''' <summary>
+    ''' A point of sale: TIPO_FACTURA "E" for e-invoices, or a printer marca with its port and baud rate.
+    ''' </summary>
+    Public Function PtoVta(nro As Integer, tipoFactura As String, Optional marca As String = "", Optional puerto As String = "", Optional baudios As String = "") As pto_vta
+        AbrirSesion()
+        Dim pv As New pto_vta With {.id = nro, .nro = nro, .Sucursal = ClsVariablesSesion.Instancia.Sucursal}
+        pv.setAdicional("TIPO_FACTURA", tipoFactura)
+        pv.PtoVtaFiscal = New fiscal With {.pto_vta_id = nro, .Pto_vta = pv, .marca = marca, .modelo = "PRUEBA", .puerto = puerto, .baudios = baudios}
+        Return pv
+    End Function
+
+    ''' <summary>A client with its IVA condition as text (and ARCA's code, 0 for none); documento is a CUIT or a DNI.</summary>
+    Public Function Cliente(iva As String, documento As String, Optional afipId As Integer = 0) As cliente
+        Dim esCuit = documento.Replace("-", "").Length = 11
+        Return New cliente With {.id = 1, .apellido = "PEREZ", .nombre = "JUAN", .iva = iva, .domicilio = "SAN MARTIN 123",
+            .tipo_documento = If(esCuit, "CUIT", "D.N.I."), .nro_documento = If(esCuit, "", documento), .cuil = If(esCuit, documento, ""),
+            .CondicionIva = New condicion_iva With {.afip_id = afipId},
+            .Localidad = New localidad With {.nombre = "ROSARIO", .Provincia = New provincia With {.nombre = "SANTA FE"}}}
+    End Function
+
+    ''' <summary>A line of a product: precio with IVA, for cantidad units; bonificacion for the whole line.</summary>
+    Public Function Linea(descripcion As String, precio As Decimal, cantidad As Decimal, iva As Decimal, Optional bonificacion As Decimal = 0) As factura_linea
+        Return New factura_linea With {.producto_id = 1, .descripcion = descripcion, .precio = precio, .cantidad = cantidad, .iva = iva, .bonificacion = bonificacion}
+    End Function
+
+    ''' <summary>An invoice or note of today, saved so that it has its row in the database.</summary>
+    Public Function Factura(pv As pto_vta, cli As cliente, tipo As String, tipoFactura As String, ParamArray lineas() As factura_linea) As factura
+        Dim f As New factura With {.tipo = tipo, .tipo_factura = tipoFactura, .fecha = Date.Today, .vencimiento = Date.Today, .Cliente = cli, .Pto_vta = pv}
+        For Each l In lineas
+            l.Factura = f
+            f.lst_FacturaLinea.Add(l)
+        Next
+        f.Update(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
+        Return f
+    End Function
+
+    ''' <summary>A payment of the given kind (EFECTIVO, TARJETA, CTA CTE ...).</summary>
+    Public Function Pago(nombre As String, tipo As String, importe As Decimal) As pago
+        Return New pago With {.importe = importe, .Forma_pago = New forma_pago With {.nombre = nombre, .tipo = tipo, .Moneda = New moneda With {.simbolo = "$"}}}
+    End Function
+
+End Module
