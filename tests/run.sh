@@ -4,6 +4,9 @@
 set -e
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
+# One run at a time on this machine: the database and the stand-in's port are shared.
+exec 9>/tmp/modfiscal-tests.lock
+flock 9
 
 if ! mysqladmin ping --silent 2>/dev/null; then
   mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld 2>/dev/null || true
