@@ -1,6 +1,7 @@
 #!/bin/bash
 # Builds everything and runs all tests: starts MariaDB on 127.0.0.1 with a fresh modfiscal
 # database, the ARCA stand-in (stubs/arca) on 127.0.0.1:18080, and the tests under Xvfb.
+# Arguments go to dotnet test (e.g. --filter EFacturaTests).
 set -e
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
@@ -38,4 +39,4 @@ mono stubs/arca/bin/Debug/net48/arca.exe 18080 > /tmp/arca-stub.log 2>&1 &
 ARCA=$!
 trap 'kill $ARCA 2>/dev/null' EXIT
 
-xvfb-run -a dotnet test tests/modFiscal.Tests.vbproj --no-build -v q --logger "console;verbosity=normal"
+xvfb-run -a dotnet test tests/modFiscal.Tests.vbproj --no-build -v q --logger "console;verbosity=normal" "$@"
