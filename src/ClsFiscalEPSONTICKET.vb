@@ -84,10 +84,11 @@ Public Class ClsFiscalEPSONTICKET
         End Try
     End Sub
     ''' <summary>
-    ''' Appends 17 answers in order. Item(n) is AnswerField_(n+3): Item(0) is AnswerField_3 and
-    ''' Item(16) is AnswerField_19.
+    ''' Replaces the answers with the 17 of the last command, in order. Item(n) is
+    ''' AnswerField_(n+3): Item(0) is AnswerField_3 and Item(16) is AnswerField_19.
     ''' </summary>
     Public Sub CargarListaRespuesta()
+        Respuestas.Clear()
         With EPSONTICKET
             Respuestas.Add(.AnswerField_3)
             Respuestas.Add(.AnswerField_4)
@@ -341,7 +342,7 @@ Public Class ClsFiscalEPSONTICKET
                             ' Whatever the sent payments leave unpaid of vTotalPagos goes as a
                             ' "CTA CTE" tender. For example, a total of 1000 with 600 paid sends
                             ' 400.
-                            Dim importeCtaCte As Decimal = Math.Round(Fac.vTotalPagos - importePagado, clsFis.cantDecimales)
+                            Dim importeCtaCte As Decimal = Math.Round(FacturaFiscal.vTotalPagos - importePagado, clsFis.cantDecimales)
                             If importeCtaCte <> 0 Then .SendInvoicePayment("CTA CTE", ArmarStringImporte(importeCtaCte, clsFis.cantDecimales), "T")
                             .CloseInvoice(ParametrFactAbre.Var01TipoDeDocumentoFiscal, ParametrFactAbre.Var03LetraDocmuentoFiscal, "FINAL")
                             .CutPaper()
@@ -450,7 +451,7 @@ Public Class ClsFiscalEPSONTICKET
     Private Function ArmarStringImporte(importe As Decimal, cantDecimales As Integer) As String
         Dim estr, entero, decim As String
         Dim num As Decimal
-        num = Math.Abs(importe)
+        num = Math.Round(Math.Abs(importe), cantDecimales)
         entero = Math.Truncate(num).ToString
         decim = (Math.Round(num, cantDecimales) - Math.Truncate(num)).ToString
         ' Keeps only the digits after the culture's decimal separator. Trailing zeros dropped by

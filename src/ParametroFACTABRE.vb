@@ -227,7 +227,7 @@ Public Class ParametroFACTABRE
         ' the second line takes the rest of it. For a longer one it takes characters 40 to 79, so
         ' a 95-character name loses its last 15.
         If F.Entidad.AyN.Trim.Length > 40 Then
-            Me.Var09NombreComercial = F.Entidad.AyN.Trim.Substring(0, 39)
+            Me.Var09NombreComercial = F.Entidad.AyN.Trim.Substring(0, 40)
             If F.Entidad.AyN.Trim.Length > 80 Then
                 Me.Var10NombreComercial = F.Entidad.AyN.Trim.Substring(40, 40)
             Else

@@ -1,0 +1,223 @@
+Imports modEntities
+
+''' <summary>
+''' The Epson ticket printer (J14) and its invoice opening data (J16), on points of sale 50-69,
+''' against the Epson stand-in: each document is read back from the text it appends to its journal.
+''' </summary>
+Public Class EpsonTicketTests
+
+    Private Shared ReadOnly RutaJournal As String = If(String.IsNullOrEmpty(Environment.GetEnvironmentVariable("EPSON_FISCAL_JOURNAL")),
+        IO.Path.Combine(IO.Path.GetTempPath, "epson_fiscal_journal.txt"), Environment.GetEnvironmentVariable("EPSON_FISCAL_JOURNAL"))
+
+    ''' <summary>The text the printer appended to its journal while accion ran.</summary>
+    Private Shared Function Impreso(accion As Action) As String
+        Dim antes = If(IO.File.Exists(RutaJournal), IO.File.ReadAllText(RutaJournal).Length, 0)
+        accion()
+        Return If(IO.File.Exists(RutaJournal), IO.File.ReadAllText(RutaJournal), "").Substring(antes)
+    End Function
+
+    Private Shared Function PtoVta(nro As Integer) As pto_vta
+        Return Datos.PtoVta(nro, "TF", marca:="EPSON_TICKET", puerto:="1", baudios:="9600")
+    End Function
+
+    ''' <summary>A ticket to a final consumer, paid in cash.</summary>
+    Private Shared Function Ticket(pv As pto_vta, pago As Decimal, ParamArray lineas() As factura_linea) As factura
+        Dim f = Datos.Factura(pv, Datos.Cliente("CONSUMIDOR FINAL", "25123456"), "T", "VENTA", lineas)
+        f.lst_Pago.Add(Datos.Pago("EFECTIVO", "EFECTIVO", pago))
+        Return f
+    End Function
+
+    ''' <summary>A credit note, paid back in cash, for one unit of the line of invoice tipo & "0050-00000007".</summary>
+    Private Shared Function NotaDeCredito(pv As pto_vta, cli As cliente, tipo As String, precio As Decimal, iva As Decimal) As factura
+        Dim fac = Datos.Factura(pv, cli, tipo, "VENTA", Datos.Linea("TORNILLO", precio, 1, iva))
+        fac.nro_factura = "0050-00000007"
+        Dim l = Datos.Linea("TORNILLO", -precio, 1, iva)
+        l.CredDeb = New factura_linea_cred_deb With {.factura_linea_id = 1, .Factura_linea = fac.lst_FacturaLinea(0)}
+        Dim nc = Datos.Factura(pv, cli, tipo, "NOTA DE CREDITO", l)
+        nc.lst_Pago.Add(Datos.Pago("EFECTIVO", "EFECTIVO", -precio))
+        Return nc
+    End Function
+
+    <Fact>
+    Public Sub Ticket_DosItemsYUnPago()
+        Dim pv = PtoVta(50)
+        Dim f = Ticket(pv, 6100, Datos.Linea("YERBA 1KG", 2500, 2, 21), Datos.Linea("AZUCAR 1KG", 1100, 1, 10.5D))
+        Dim ep As New ClsFiscalEPSONTICKET(pv)
+        Assert.True(ep.ControlarSiTieneFiscal)
+        ep.EPSONTICKET.OpenTicket() ' a sale left open on the printer
+        Dim antes = ep.BuscarUltimoNroGenerado("T", "VENTA")
+
+        Dim texto = Impreso(Sub()
+                                ep.Cancela()
+                                ep.GenerarDocumentoFiscalCantidad(f)
+                            End Sub)
+
+        Assert.Equal(antes + 1, ep.BuscarUltimoNroGenerado("T", "VENTA"))
+        Assert.Contains("DOCUMENTO CANCELADO", texto)
+        Assert.Contains($"TIQUE  Nro {antes + 1:00000000}", texto)
+        Assert.Contains("2 x 2500.00 YERBA 1KG (IVA 21%)", texto)
+        Assert.Contains("1 x 1100.00 AZUCAR 1KG (IVA 10.5%)", texto)
+        Assert.Matches("TOTAL +6100.00\r?\nPago: EFECTIVO +6100.00", texto)
+        Assert.DoesNotContain("Vuelto", texto)
+    End Sub
+
+    <Fact>
+    Public Sub FacturaA_ResponsableInscripto_PreciosNetos()
+        Dim pv = PtoVta(51)
+        Dim f = Datos.Factura(pv, Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-1"), "A", "VENTA",
+                              Datos.Linea("TORNILLO", 121, 2, 21), Datos.Linea("HARINA", 110.5D, 1, 10.5D))
+        f.lst_Pago.Add(Datos.Pago("EFECTIVO", "EFECTIVO", 352.5D))
+        Dim ep As New ClsFiscalEPSONTICKET(pv)
+        Assert.True(ep.ControlarSiTieneFiscal)
+        Dim antes = ep.BuscarUltimoNroGenerado("A", "VENTA")
+
+        Dim texto = Impreso(Sub() ep.GenerarDocumentoFiscalCantidad(f))
+
+        Assert.Equal(antes + 1, ep.BuscarUltimoNroGenerado("A", "VENTA"))
+        Assert.Contains($"FACTURA A  Nro {antes + 1:00000000}", texto)
+        Assert.Matches("Cliente: PEREZ JUAN\r?\nDocumento: CUIT 30712345671  IVA comprador: I", texto)
+        Assert.Contains("2 x 100.00 TORNILLO (IVA 21%)", texto)
+        Assert.Contains("1 x 100.00 HARINA (IVA 10.5%)", texto)
+        Assert.Matches("TOTAL +352.50\r?\nPago: EFECTIVO +352.50", texto)
+        Assert.DoesNotContain("Vuelto", texto)
+    End Sub
+
+    <Fact>
+    Public Sub NotaDeCreditoA_DeUnaFactura()
+        Dim pv = PtoVta(52)
+        Dim nc = NotaDeCredito(pv, Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-1"), "A", 121, 21)
+        Dim ep As New ClsFiscalEPSONTICKET(pv)
+        Assert.True(ep.ControlarSiTieneFiscal)
+        Dim antes = ep.BuscarUltimoNroGenerado("A", "NOTA DE CREDITO")
+
+        Dim texto = Impreso(Sub() ep.GenerarDocumentoFiscalCantidad(nc))
+
+        Assert.Equal(antes + 1, ep.BuscarUltimoNroGenerado("A", "NOTA DE CREDITO"))
+        Assert.Contains($"NOTA DE CREDITO A  Nro {antes + 1:00000000}", texto)
+        Assert.Contains("Comprobante asociado: A0050-00000007", texto)
+        Assert.Contains("1 x 100.00 TORNILLO (IVA 21%)", texto)
+        Assert.Matches("TOTAL +121.00\r?\nPago: EFECTIVO +121.00", texto)
+        ' Paid back in full: no current-account tender and no change.
+        Assert.DoesNotContain("CTA CTE", texto)
+        Assert.DoesNotContain("Vuelto", texto)
+    End Sub
+
+    <Fact>
+    Public Sub Jornada_PonerFechaHora_YCierreZ()
+        Dim ep As New ClsFiscalEPSONTICKET(PtoVta(53))
+        Assert.True(ep.ControlarSiTieneFiscal)
+        ep.EPSONTICKET.SetGetDateTime("S", "200101", "120000") ' the printer's clock is off
+        Assert.False(ep.HoraIgualAlSistema)
+
+        ep.PonerFechaHora()
+        Assert.True(ep.HoraIgualAlSistema)
+
+        Dim antes = ep.BuscarUltimoNroGenerado("T", "LOTE")
+        Dim texto = Impreso(Sub() ep.CierreZ())
+        Assert.Equal(CStr(antes + 1), ep.Respuestas(0))
+        Assert.Contains($"CIERRE Z Nro {antes + 1:00000000} {Date.Today:yyyy-MM-dd}", texto)
+    End Sub
+
+    <Fact>
+    Public Sub ConsultarArca_ProximoNumeroTrasUnTicket()
+        Dim pv = PtoVta(54)
+        Dim f = Ticket(pv, 500, Datos.Linea("PAN", 500, 1, 21))
+        Dim fiscal As New ClsFiscal
+        Dim antes = fiscal.ConsultarArca(pv, f, "T")
+        Assert.True(antes.Ok, antes.Msg)
+
+        Dim texto = Impreso(Sub() Call New ClsFiscalEPSONTICKET(pv).GenerarDocumentoFiscalCantidad(f))
+
+        Assert.Contains("TIQUE  Nro " & antes.Nro, texto)
+        Assert.Equal((CInt(antes.Nro) + 1).ToString("00000000"), fiscal.ConsultarArca(pv, f, "T").Nro)
+    End Sub
+
+    <Fact>
+    Public Sub BuscarUltimoNroGenerado_CadaOperacionLeeSuContador()
+        Dim pv = PtoVta(55)
+        Dim nc = NotaDeCredito(pv, Datos.Cliente("CONSUMIDOR FINAL", "25123456"), "B", 500, 21)
+        Dim ep As New ClsFiscalEPSONTICKET(pv)
+        Dim operaciones = {({"A", "VENTA"}), ({"B", "VENTA"}), ({"A", "NOTA DE CREDITO"}), ({"B", "NOTA DE CREDITO"}), ({"B", "LOTE"})}
+        Dim leer = Function() operaciones.Select(Function(o) ep.BuscarUltimoNroGenerado(o(0), o(1))).ToArray
+        Dim antes = leer()
+
+        Dim texto = Impreso(Sub() ep.GenerarDocumentoFiscalCantidad(nc))
+
+        Assert.Contains($"NOTA DE CREDITO B  Nro {antes(3) + 1:00000000}", texto)
+        Assert.Equal({antes(0), antes(1), antes(2), antes(3) + 1, antes(4)}, leer())
+        Assert.Equal(0, ep.BuscarUltimoNroGenerado("B", "RECIBO"))
+    End Sub
+
+    <Fact>
+    Public Sub Ticket_DiferenciaDentroDeLaTolerancia_ImprimeAjusteDeRedondeo()
+        Dim pv = PtoVta(56)
+        Dim f = Ticket(pv, 10.01D, Datos.Linea("PAN", 10, 1, 21))
+
+        Dim texto = Impreso(Sub() Call New ClsFiscalEPSONTICKET(pv).GenerarDocumentoFiscalCantidad(f))
+
+        Assert.Matches("Recargo: ajuste redondeo +0.01\r?\n-+\r?\nTOTAL +10.01\r?\nPago: EFECTIVO +10.01", texto)
+        Assert.DoesNotContain("Vuelto", texto)
+    End Sub
+
+    <Fact>
+    Public Sub Ticket_DiferenciaMayorALaTolerancia_Falla()
+        Dim pv = PtoVta(57)
+        Dim f = Ticket(pv, 10.05D, Datos.Linea("PAN", 10, 1, 21))
+
+        Dim ex = Assert.Throws(Of Exception)(Sub() Call New ClsFiscalEPSONTICKET(pv).GenerarDocumentoFiscalCantidad(f))
+        Assert.Equal("Existe una diferencia mayor a la permitida por el parámetro: TOLERANCIA AJUSTE CONTABLE.", ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub Ticket_PrecioQueRedondeaAlEnteroSiguiente()
+        Dim pv = PtoVta(58)
+        ' 13 x 3 less 0.0001 for the line: a unit price of 12.99996..., sent with 4 decimals as 13.0000.
+        Dim f = Ticket(pv, 39, Datos.Linea("QUESO", 13, 3, 21, 0.0001D))
+
+        Dim texto = Impreso(Sub() Call New ClsFiscalEPSONTICKET(pv).GenerarDocumentoFiscalCantidad(f))
+
+        Assert.Contains("3 x 13.00 QUESO (IVA 21%)", texto)
+        Assert.Matches("TOTAL +39.00", texto)
+    End Sub
+
+    <Theory>
+    <InlineData("RESPONSABLE INSCRIPTO", "30-71234567-1", "I", "CUIT", "30712345671")>
+    <InlineData("EXENTO", "30-50001234-6", "E", "CUIT", "30500012346")>
+    <InlineData("MONOTRIBUTISTA", "25123456", "M", "DNI", "25123456")>
+    <InlineData("CONSUMIDOR FINAL", "25123456", "F", "DNI", "25123456")>
+    Public Sub CargarDatosFactura_SegunIvaDelComprador(iva As String, documento As String, ivaComprador As String, tipoDocumento As String, nroDocumento As String)
+        Dim f As New factura With {.tipo = "B", .tipo_factura = "VENTA", .Cliente = Datos.Cliente(iva, documento)}
+        Dim p As New ParametroFACTABRE
+
+        Assert.True(p.CargarDatosFactura(f))
+        Assert.Equal({ivaComprador, tipoDocumento, nroDocumento}, {p.Var08IvaComprador, p.Var11TipoDocumento, p.Var12NroDocumento})
+    End Sub
+
+    <Fact>
+    Public Sub CuitInvalido_NoLlegaALaImpresora()
+        Dim pv = PtoVta(59)
+        Dim f = Datos.Factura(pv, Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-2"), "A", "VENTA", Datos.Linea("TORNILLO", 121, 1, 21))
+        f.lst_Pago.Add(Datos.Pago("EFECTIVO", "EFECTIVO", 121))
+        Dim ex As Exception = Nothing
+
+        Dim texto = Impreso(Sub() ex = Record.Exception(Sub() Call New ClsFiscalEPSONTICKET(pv).GenerarDocumentoFiscalCantidad(f)))
+
+        Assert.Equal("Error al cargar los datos de la factura.", ex?.Message)
+        Assert.Equal("", texto)
+    End Sub
+
+    <Theory>
+    <InlineData(50)>
+    <InlineData(95)>
+    Public Sub CargarDatosFactura_NombreDeMasDe40_EnDosLineas(largo As Integer)
+        Dim cli = Datos.Cliente("CONSUMIDOR FINAL", "25123456")
+        cli.nombre = ""
+        cli.apellido = String.Concat(Enumerable.Range(0, largo).Select(Function(i) ChrW(65 + i Mod 26)))
+        Dim p As New ParametroFACTABRE
+
+        Assert.True(p.CargarDatosFactura(New factura With {.tipo = "B", .tipo_factura = "VENTA", .Cliente = cli}))
+        Assert.Equal(cli.apellido.Substring(0, 40), p.Var09NombreComercial)
+        Assert.Equal(cli.apellido.Substring(40, Math.Min(40, largo - 40)), p.Var10NombreComercial)
+    End Sub
+
+End Class
