@@ -21,12 +21,13 @@ Public Module Datos
     ''' <summary>
     ''' Opens the session: company CUIT 20-12345678-6 with its certificate by file path. Mono's test
     ''' host does not read the test configuration's applicationSettings into modFiscal's My.Settings
-    ''' (a program's own .exe.config is read), so they are copied in here.
+    ''' (a program's own .exe.config is read), so they are copied in here; once a proxy has read
+    ''' My.Settings, Mono gives the section no more, and the values copied stay.
     ''' </summary>
     Public Sub AbrirSesion()
         Dim seccion = CType(ConfigurationManager.GetSection("applicationSettings/modFiscal.My.MySettings"), ClientSettingsSection)
         Dim ajustes = GetType(modFiscal.ClsFiscal).Assembly.GetType("modFiscal.My.MySettings").GetProperty("Default").GetValue(Nothing)
-        For Each ajuste As SettingElement In seccion.Settings
+        For Each ajuste As SettingElement In If(seccion?.Settings, New SettingElementCollection)
             ajustes(ajuste.Name) = ajuste.Value.ValueXml.InnerText
         Next
         Dim empresa As New empresa With {.cuit = "20-12345678-6", .marca = "MODFISCAL PRUEBA"}
