@@ -159,14 +159,14 @@ Public Class ClsWsmtxca
                         .cantidadSpecified = True
 
                         .codigoCondicionIVA = FeTablas.GetAlicuotaIva(Redon(CDec(lin.iva)))
-                        ' Types 1, 2 and 3 carry the price without VAT, for example precio 121 at
-                        ' iva 21 gives 121 / 1.21 = 100.00.
+                        ' Types 1, 2 and 3 carry the price without VAT (suntuario still in), for
+                        ' example precio 121 at iva 21 gives 100.00, and 131 with suntuario 10 gives 110.00.
                         If {"1", "2", "3"}.Contains(ComprobanteCae.codigoTipoComprobante) Then
                             'Tipo Factura     A / M
                             .importeBonificacion = Redon(CDec(lin.bonificacion - lin.TotIvaBonif))
                             .importeBonificacionSpecified = .importeBonificacion > 0
 
-                            .precioUnitario = Redon(CDec(lin.precio / (1 + (lin.iva / 100))))
+                            .precioUnitario = Redon(CDec(lin.v_PrecioSinIva))
 
                             .importeIVA = Redon(CDec(lin.TotIvaPeso - lin.TotIvaBonif))
                             .importeIVASpecified = True
