@@ -212,9 +212,10 @@ Public Class ClsWsfev1
                 'Configuramos el numero de factura en el objeto
                 _factura.nro_factura = CerosAIzq(CStr(_factura.Pto_vta.nro), 4, "0", True) & "-" & CerosAIzq(CStr(cbte_nro), 8, "0", True)
 
-                ' Credit-note types set the sign to -1. Every amount built after this point is
-                ' multiplied by _InvertirTotales, so these vouchers are sent with negated totals.
-                ' This must be set before the amounts and the Cargar* helpers below run.
+                ' Credit-note types set the sign to -1, any other type back to 1. Every amount built
+                ' after this point is multiplied by _InvertirTotales, so these vouchers are sent with
+                ' negated totals. This must be set before the amounts and the Cargar* helpers below run.
+                _InvertirTotales = 1
                 If {"3", "8", "203", "208", "13"}.Contains(CStr(.CbteTipo)) Then
                     'Nota de credito o devolucion
                     _InvertirTotales = -1
