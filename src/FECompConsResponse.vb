@@ -11,10 +11,9 @@ Public Class FECompConsResponse
 
     Public ReadOnly Property v_CbteFch As String
         Get
-            ' CbteFch must be in yyyyMMdd form or ParseExact throws FormatException. The escaped
-            ' slash writes a literal "/" in any culture. CDate then reads that text back, and CStr
-            ' formats it in the current culture's date pattern.
-            Dim x As DateTime = CDate(Date.ParseExact(CbteFch, "yyyyMMdd", Nothing).ToString("dd\/MM\/yyyy"))
+            ' CbteFch must be in yyyyMMdd form or ParseExact throws FormatException. CStr formats
+            ' the date in the current culture's date pattern.
+            Dim x As DateTime = Date.ParseExact(CbteFch, "yyyyMMdd", Nothing)
             Return CStr(x)
         End Get
     End Property
