@@ -18,18 +18,29 @@ Public Module Datos
     ''' <summary>The WSAA of the ARCA stand-in (test configuration).</summary>
     Public ReadOnly Property UrlWsaa As String = ConfigurationManager.AppSettings("urlWsaa")
 
+    Private _serviciosApuntados As Boolean
+
     ''' <summary>
-    ''' Opens the session: company CUIT 20-12345678-6 with its certificate by file path. Mono's test
-    ''' host does not read the test configuration's applicationSettings into modFiscal's My.Settings
-    ''' (a program's own .exe.config is read), so they are copied in here; once a proxy has read
-    ''' My.Settings, Mono gives the section no more, and the values copied stay.
+    ''' Opens the session: company CUIT 20-12345678-6 with its certificate by file path. The first
+    ''' call points modFiscal's My.Settings at the services of the test configuration: Mono's test
+    ''' host reads a program's own .exe.config, not the test's, and its first SOAP client puts
+    ''' System.Web's configuration system, which does not see the test configuration, in place of
+    ''' the client one (only once), so that is put back first.
     ''' </summary>
     Public Sub AbrirSesion()
-        Dim seccion = CType(ConfigurationManager.GetSection("applicationSettings/modFiscal.My.MySettings"), ClientSettingsSection)
-        Dim ajustes = GetType(modFiscal.ClsFiscal).Assembly.GetType("modFiscal.My.MySettings").GetProperty("Default").GetValue(Nothing)
-        For Each ajuste As SettingElement In If(seccion?.Settings, New SettingElementCollection)
-            ajustes(ajuste.Name) = ajuste.Value.ValueXml.InnerText
-        Next
+        If Not _serviciosApuntados Then
+            Using New modFiscal.wsaa.LoginCMSService()
+            End Using
+            Dim cm = GetType(ConfigurationManager)
+            Dim sistema = Activator.CreateInstance(cm.Assembly.GetType("System.Configuration.ClientConfigurationSystem", True), True)
+            cm.GetMethod("ChangeConfigurationSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {sistema})
+            Dim seccion = CType(ConfigurationManager.GetSection("applicationSettings/modFiscal.My.MySettings"), ClientSettingsSection)
+            Dim ajustes = GetType(modFiscal.ClsFiscal).Assembly.GetType("modFiscal.My.MySettings").GetProperty("Default").GetValue(Nothing)
+            For Each ajuste As SettingElement In seccion.Settings
+                ajustes(ajuste.Name) = ajuste.Value.ValueXml.InnerText
+            Next
+            _serviciosApuntados = True
+        End If
         Dim empresa As New empresa With {.cuit = "20-12345678-6", .marca = "MODFISCAL PRUEBA"}
         empresa.setAdicional("CERTIFICADO", RutaCertificado)
         ClsVariablesSesion.Instancia.Empresa = empresa

@@ -9,20 +9,6 @@ Imports Newtonsoft.Json
 ''' </summary>
 Public Class EFacturaTests
 
-    ''' <summary>
-    ''' Under Mono the first SOAP proxy puts System.Web's configuration system in place of
-    ''' ConfigurationManager's; in the test host (no entry assembly) that one does not see the test
-    ''' configuration, so Datos.AbrirSesion and the connection string stop working (a program keeps
-    ''' its .exe.config). The web one is put in place only once: after it the client one goes back.
-    ''' </summary>
-    Shared Sub New()
-        Using New modFiscal.wsaa.LoginCMSService()
-        End Using
-        Dim cm = GetType(Configuration.ConfigurationManager)
-        Dim cliente = Activator.CreateInstance(cm.Assembly.GetType("System.Configuration.ClientConfigurationSystem", True), True)
-        cm.GetMethod("ChangeConfigurationSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {cliente})
-    End Sub
-
     ''' <summary>A ClsFiscal connected, as the sales program does, to an "E" point of sale.</summary>
     Private Shared Function Conectar(pv As pto_vta) As ClsFiscal
         Dim fiscal As New ClsFiscal
