@@ -888,7 +888,7 @@ Public Class ClsFiscal
                            v_Subtotal,
                            vSubtotalSinIva,
                            v_suntuario_bonificacion,
-                           ImporteNeto = Math.Abs(v_PrecioBonificado - (v_montoIvaPeso - v_iva_bonificacion) / cantidad - (v_montoSuntuarioPeso - v_suntuario_bonificacion) / cantidad) + interes / cantidad,
+                           ImporteNeto = Math.Abs(v_PrecioBonificado - (TotIvaPeso - TotIvaBonif) / cantidad - (TotSuntuarioPeso - TotSuntuarioBonif) / cantidad) + interes / cantidad,
                            montoSuntuario = v_montoSuntuarioPeso - v_suntuario_bonificacion,
                            servicio_id,
                            magnitud,
@@ -1047,7 +1047,7 @@ Public Class ClsFiscal
             Dim cSeparador As String = " | "
             Dim lstDescCuotas As New List(Of String)
 
-            For Each p In lstFormaPagoInfoCuotas()
+            For Each p In lstFormaPagoInfoCuotas(Moneda)
                 If Moneda IsNot Nothing Then
                     lstDescCuotas.Add(p.descripcion & " " & Moneda.v_Base_o_Moneda.simbolo & String.Format("{0:N2}", p.total) & IIf(Not String.IsNullOrWhiteSpace(p.pago_cuotas), " Cuotas: " & p.pago_cuotas, ""))
                 Else
