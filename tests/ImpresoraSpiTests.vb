@@ -12,12 +12,14 @@ Imports MySql.Data.MySqlClient
 Public Class ImpresoraSpiTests
 
     ''' <summary>
-    ''' Datos.PtoVta(nro, "FC", marca:="HASAR", puerto:=puerto, baudios:="9600"); but Datos.AbrirSesion
-    ''' throws once My.Settings has been read in the process (under Mono its applicationSettings section
-    ''' is then Nothing), so the session is opened only once here.
+    ''' Datos.PtoVta(nro, "FC", marca:="HASAR", puerto:=puerto, baudios:="9600"), but under Mono the first
+    ''' read of modFiscal's My.Settings (New ClsWsfev1) leaves ConfigurationManager without the test
+    ''' configuration: Datos.AbrirSesion then throws and the connection string is gone. So the session and
+    ''' its connection are opened once, before any ClsFiscal connects.
     ''' </summary>
     Private Shared Function PtoVtaSpi(nro As Integer, Optional puerto As String = "1") As pto_vta
         If ClsVariablesSesion.Instancia.Sucursal Is Nothing Then Datos.AbrirSesion()
+        ClsVariablesSesion.Instancia.getConn()
         Dim pv As New pto_vta With {.id = nro, .nro = nro, .Sucursal = ClsVariablesSesion.Instancia.Sucursal}
         pv.setAdicional("TIPO_FACTURA", "FC")
         pv.PtoVtaFiscal = New fiscal With {.pto_vta_id = nro, .Pto_vta = pv, .marca = "HASAR", .modelo = "PRUEBA", .puerto = puerto, .baudios = "9600"}
