@@ -11,21 +11,6 @@ Imports MySql.Data.MySqlClient
 ''' </summary>
 Public Class ImpresoraSpiTests
 
-    ''' <summary>
-    ''' Datos.PtoVta(nro, "FC", marca:="HASAR", puerto:=puerto, baudios:="9600"), but under Mono the first
-    ''' read of modFiscal's My.Settings (New ClsWsfev1) leaves ConfigurationManager without the test
-    ''' configuration: Datos.AbrirSesion then throws and the connection string is gone. So the session and
-    ''' its connection are opened once, before any ClsFiscal connects.
-    ''' </summary>
-    Private Shared Function PtoVtaSpi(nro As Integer, Optional puerto As String = "1") As pto_vta
-        If ClsVariablesSesion.Instancia.Sucursal Is Nothing Then Datos.AbrirSesion()
-        ClsVariablesSesion.Instancia.getConn()
-        Dim pv As New pto_vta With {.id = nro, .nro = nro, .Sucursal = ClsVariablesSesion.Instancia.Sucursal}
-        pv.setAdicional("TIPO_FACTURA", "FC")
-        pv.PtoVtaFiscal = New fiscal With {.pto_vta_id = nro, .Pto_vta = pv, .marca = "HASAR", .modelo = "PRUEBA", .puerto = puerto, .baudios = "9600"}
-        Return pv
-    End Function
-
     ''' <summary>A ClsFiscal connected to the point of sale's printer, as the sales program does first.</summary>
     Private Shared Function Conectado(pv As pto_vta) As ClsFiscal
         Dim cf As New ClsFiscal
@@ -56,7 +41,7 @@ Public Class ImpresoraSpiTests
 
     <Fact>
     Public Sub FacturaB_AgrupaLineasYPagos_LuegoFacturaA_ConPreciosNetos()
-        Dim pv = PtoVtaSpi(20)
+        Dim pv = Datos.PtoVta(20, "FC", "HASAR", "1", "9600")
         pv.setAdicional("VENDEDOR", "1")
         pv.setAdicional("PIE_DETALLE", "GRACIAS POR SU COMPRA")
         Dim cf = Conectado(pv)
@@ -99,7 +84,7 @@ Public Class ImpresoraSpiTests
 
     <Fact>
     Public Sub NotaCredito_ConLaFacturaReferida_YNotaDebito()
-        Dim pv = PtoVtaSpi(21)
+        Dim pv = Datos.PtoVta(21, "FC", "HASAR", "1", "9600")
         Dim cf = Conectado(pv)
         Dim cli = Datos.Cliente("CONSUMIDOR FINAL", "0")
         ' Credit notes are stored with negative prices; the printer gets them positive.
@@ -124,7 +109,7 @@ Public Class ImpresoraSpiTests
 
     <Fact>
     Public Sub Recibo_DosLineas_YReciboOficial()
-        Dim pv = PtoVtaSpi(22)
+        Dim pv = Datos.PtoVta(22, "FC", "HASAR", "1", "9600")
         Dim cf = Conectado(pv)
         Dim re As New recibo With {.nro_recibo = "0022-00000015", .Cliente = Datos.Cliente("CONSUMIDOR FINAL", "30111222"), .PtoVta = pv}
         For cuota = 1 To 2
@@ -149,7 +134,7 @@ Public Class ImpresoraSpiTests
 
     <Fact>
     Public Sub Remito_AgrupaPorProducto_YLaCabeceraQuedaEnLaImpresora()
-        Dim pv = PtoVtaSpi(24)
+        Dim pv = Datos.PtoVta(24, "FC", "HASAR", "1", "9600")
         pv.setAdicional("CABECERA_DETALLE", "SUCURSAL CENTRO")
         Dim cf = Conectado(pv)
         Dim stk As New producto_stk With {.producto_id = 7, .Producto = New producto With {.id = 7, .descripcion = "TORNILLO 6MM", .precio = 50},
@@ -172,7 +157,7 @@ Public Class ImpresoraSpiTests
 
     <Fact>
     Public Sub Jornada_CierresXZ_Reporte_DocumentosSueltos_YFechaHora()
-        Dim pv = PtoVtaSpi(23)
+        Dim pv = Datos.PtoVta(23, "FC", "HASAR", "1", "9600")
         Dim cf = Conectado(pv)
         Dim fiscal = pv.PtoVtaFiscal
         Assert.Equal(1000.0F, cf.getLimiteConsumidorFinal(fiscal))
@@ -216,7 +201,7 @@ Public Class ImpresoraSpiTests
 
     <Fact>
     Public Sub ControlarSiTieneFiscal_SinPuerto_FalseConElMensaje_ConPuerto_True()
-        Dim pv = PtoVtaSpi(25, puerto:="")
+        Dim pv = Datos.PtoVta(25, "FC", "HASAR", "", "9600")
         Dim cf As New ClsFiscal
         Assert.False(cf.ControlarSiTieneFiscal(pv.PtoVtaFiscal))
         Assert.Equal("No se pudo establecer la comunicación con la Impresora Fiscal.", cf.oFiscalElectronica.Errmensaje)
@@ -246,7 +231,7 @@ Public Class ImpresoraSpiTests
 
     <Fact>
     Public Sub PuedeImprimir_RechazaDescuentoIgualAlNeto_YMasDeSeisPagos()
-        Dim pv = PtoVtaSpi(26)
+        Dim pv = Datos.PtoVta(26, "FC", "HASAR", "1", "9600")
         Dim cf = Conectado(pv)
         Dim cli = Datos.Cliente("CONSUMIDOR FINAL", "0")
         Dim f = Datos.Factura(pv, cli, "B", "VENTA", Datos.Linea("HELADERA", 121, 1, 21), Datos.Linea("DESCUENTO", -121, 1, 21))
@@ -276,7 +261,7 @@ Public Class ImpresoraSpiTests
                       End Sub
         Guardar("2")
         Try
-            Dim pv = PtoVtaSpi(27)
+            Dim pv = Datos.PtoVta(27, "FC", "HASAR", "1", "9600")
             Dim cf = Conectado(pv)
             ' Each net of 10.00 at 21% (8.2644...) prints as 8.26: the three lose 0.0162 with IVA.
             Dim f = Datos.Factura(pv, Datos.Cliente("CONSUMIDOR FINAL", "0"), "B", "VENTA",
@@ -311,7 +296,7 @@ Public Class ImpresoraSpiTests
 
     <Fact>
     Public Sub ConsumidorFinal_TomaRazonSocialDocumentoYDomicilioPorDefecto()
-        Dim pv = PtoVtaSpi(28)
+        Dim pv = Datos.PtoVta(28, "FC", "HASAR", "1", "9600")
         pv.setAdicional("RAZONSOCIAL_DEFECTO", "CONSUMIDOR FINAL")
         pv.setAdicional("DNI_DEFECTO", "99999999")
         pv.setAdicional("DOMICILIO_DEFECTO", "SIN DOMICILIO")
@@ -331,7 +316,7 @@ Public Class ImpresoraSpiTests
 
     <Fact>
     Public Sub N2String_RedondeaConCuatroDecimales_YDescripCut_CortaSegunElPuntoDeVenta()
-        Dim pv = PtoVtaSpi(29)
+        Dim pv = Datos.PtoVta(29, "FC", "HASAR", "1", "9600")
         Dim cf As New ClsFiscal With {.setFactura = New factura With {.Pto_vta = pv}}
         Assert.Equal("12.3500", cf.N2String(12.345678D, 2))
         Assert.Equal("12.3457", cf.N2String(12.345678D))
