@@ -9,9 +9,9 @@ Module Wsfev1
     ' ARCA's receptor IVA conditions and the voucher classes each is valid for.
     Private ReadOnly Condiciones As (Id As Integer, Desc As String, Clases As String)() = {
         (1, "IVA Responsable Inscripto", "A/M/C"), (4, "IVA Sujeto Exento", "B/C"), (5, "Consumidor Final", "B/C"),
-        (6, "Responsable Monotributo", "A/M/B/C"), (7, "Sujeto No Categorizado", "B/C"), (8, "Proveedor del Exterior", "B/C"),
-        (9, "Cliente del Exterior", "B/C"), (10, "IVA Liberado - Ley N° 19.640", "B/C"), (13, "Monotributista Social", "A/M/B/C"),
-        (15, "IVA No Alcanzado", "B/C"), (16, "Monotributo Trabajador Independiente Promovido", "A/M/B/C")}
+        (6, "Responsable Monotributo", "A/M/C"), (7, "Sujeto No Categorizado", "B/C"), (8, "Proveedor del Exterior", "B/C"),
+        (9, "Cliente del Exterior", "B/C"), (10, "IVA Liberado - Ley N° 19.640", "B/C"), (13, "Monotributista Social", "A/M/C"),
+        (15, "IVA No Alcanzado", "B/C"), (16, "Monotributo Trabajador Independiente Promovido", "A/M/C")}
 
     Function Atender(p As XElement) As XElement
         Dim op = p.Name.LocalName
