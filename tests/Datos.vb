@@ -1,4 +1,5 @@
 Imports modEntities
+Imports MySql.Data.MySqlClient
 Imports System.Configuration
 Imports System.IO
 
@@ -86,6 +87,40 @@ Public Module Datos
     ''' <summary>A payment of the given kind (EFECTIVO, TARJETA, CTA CTE ...).</summary>
     Public Function Pago(nombre As String, tipo As String, importe As Decimal) As pago
         Return New pago With {.importe = importe, .Forma_pago = New forma_pago With {.nombre = nombre, .tipo = tipo, .Moneda = New moneda With {.simbolo = "$"}}}
+    End Function
+
+    ''' <summary>Runs SQL on the session's connection, with values as @p0, @p1 ...; gives the id inserted.</summary>
+    Public Function Ejecutar(sql As String, ParamArray valores() As Object) As Long
+        Using cmd As New MySqlCommand(sql, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
+            For i = 0 To valores.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, valores(i))
+            Next
+            cmd.ExecuteNonQuery()
+            Return cmd.LastInsertedId
+        End Using
+    End Function
+
+    ''' <summary>The factura row as stored: number, request, response and adicionales.</summary>
+    Public Function Guardada(id As Integer) As factura
+        Using cmd As New MySqlCommand("SELECT nro_factura, fe_request, fe_response, adicionales FROM factura WHERE id = @id", ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
+            cmd.Parameters.AddWithValue("@id", id)
+            Using dr = cmd.ExecuteReader()
+                Assert.True(dr.Read())
+                Return New factura With {.id = id, .nro_factura = dr.GetString(0), .fe_request = dr.GetString(1), .fe_response = dr.GetString(2), .adicionales = dr.GetString(3)}
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>What a printer stand-in appended to its journal (variable, else archivo in the temp folder) while accion ran.</summary>
+    Public Function Impreso(variable As String, archivo As String, accion As Action) As String
+        Dim ruta = If(Environment.GetEnvironmentVariable(variable), Path.Combine(Path.GetTempPath, archivo))
+        Dim antes = If(File.Exists(ruta), New FileInfo(ruta).Length, 0)
+        accion()
+        If Not File.Exists(ruta) Then Return ""
+        Using fs As New FileStream(ruta, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+            fs.Seek(antes, SeekOrigin.Begin)
+            Return New StreamReader(fs).ReadToEnd
+        End Using
     End Function
 
 End Module

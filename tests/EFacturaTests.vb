@@ -17,27 +17,6 @@ Public Class EFacturaTests
         Return fiscal
     End Function
 
-    Private Shared Function Ejecutar(sql As String, ParamArray valores() As Object) As Long
-        Using cmd As New MySqlCommand(sql, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
-            For i = 0 To valores.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, valores(i))
-            Next
-            cmd.ExecuteNonQuery()
-            Return cmd.LastInsertedId
-        End Using
-    End Function
-
-    ''' <summary>The factura row as stored: number, request, response and adicionales.</summary>
-    Private Shared Function Guardada(id As Integer) As factura
-        Using cmd As New MySqlCommand("SELECT nro_factura, fe_request, fe_response, adicionales FROM factura WHERE id = @id", ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
-            cmd.Parameters.AddWithValue("@id", id)
-            Using dr = cmd.ExecuteReader()
-                Assert.True(dr.Read())
-                Return New factura With {.id = id, .nro_factura = dr.GetString(0), .fe_request = dr.GetString(1), .fe_response = dr.GetString(2), .adicionales = dr.GetString(3)}
-            End Using
-        End Using
-    End Function
-
     Private Shared Function ConsumidorFinal() As cliente
         Return Datos.Cliente("CONSUMIDOR FINAL", "30111222")
     End Function
@@ -49,7 +28,7 @@ Public Class EFacturaTests
     Public Sub J1_Inicializar_ConCertificado_IniciaSesionYReusaElTicket(origen As String)
         Dim pv = Datos.PtoVta(1, "E")
         If origen <> "archivo" Then
-            Dim id = CInt(Ejecutar("INSERT INTO certificado (archivo) VALUES (@p0)", File.ReadAllBytes(Datos.RutaCertificado)))
+            Dim id = CInt(Datos.Ejecutar("INSERT INTO certificado (archivo) VALUES (@p0)", File.ReadAllBytes(Datos.RutaCertificado)))
             ClsVariablesSesion.Instancia.Empresa.setAdicional("CERTIFICADO", "")
             If origen = "empresa" Then ClsVariablesSesion.Instancia.Empresa.certificado_id = id Else pv.certificado_id = id
         End If
@@ -123,7 +102,7 @@ Public Class EFacturaTests
         Assert.Equal("0003-00000001", fiscal.FacturaFiscal(nc))
 
         For Each f In {fb, fa, nc}
-            Dim g = Guardada(f.id)
+            Dim g = Datos.Guardada(f.id)
             Assert.Equal(f.nro_factura, g.nro_factura)
             Assert.Equal(14, g.getAdicional("fe_cae").Length)
             Assert.Equal(8, g.getAdicional("fe_cae_vto").Length)
@@ -132,8 +111,8 @@ Public Class EFacturaTests
             Assert.StartsWith(Date.Today.ToString("yyyyMMdd"), g.getAdicional("fe_fecha_proceso"))
             Assert.Contains(g.getAdicional("fe_cae"), g.fe_response)
         Next
-        Assert.Equal({"6", "1", "3"}, {fb, fa, nc}.Select(Function(f) Guardada(f.id).getAdicional("fe_codigo_comprobante")))
-        Dim asoc = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(Guardada(nc.id).fe_request).FeDetReq(0).CbtesAsoc.Single()
+        Assert.Equal({"6", "1", "3"}, {fb, fa, nc}.Select(Function(f) Datos.Guardada(f.id).getAdicional("fe_codigo_comprobante")))
+        Dim asoc = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(Datos.Guardada(nc.id).fe_request).FeDetReq(0).CbtesAsoc.Single()
         Assert.Equal({1L, 3L, 1L}, {CLng(asoc.Tipo), CLng(asoc.PtoVta), asoc.Nro})
 
         ' The same ClsFiscal goes on with an invoice after the credit note: its totals are sent positive.
@@ -170,22 +149,22 @@ Public Class EFacturaTests
         Assert.Equal("Error en el comprobante, se generaron archivos de los errores en el Escritorio.", fiscal.oFiscalElectronica.Errmensaje)
         Assert.Contains("<CbteTipo>8</CbteTipo>", File.ReadAllText(archivos(0)))
         Assert.Contains("<Code>10040</Code>", File.ReadAllText(archivos(1)))
-        Assert.Equal("", Guardada(nc.id).getAdicional("fe_cae"))
+        Assert.Equal("", Datos.Guardada(nc.id).getAdicional("fe_cae"))
     End Sub
 
     <Fact>
     Public Sub J3_FacturaFiscal_FacturaDeCreditoMiPyme_LlevaOpcionalesYVencimiento()
         Dim pv = Datos.PtoVta(9, "E")
         Dim sucursal = ClsVariablesSesion.Instancia.Sucursal.Entidad
-        sucursal.id = CInt(Ejecutar("INSERT INTO entidad (apellido) VALUES ('CASA CENTRAL')"))
-        Ejecutar("INSERT INTO entidad_cuenta (entidad_id, cbu) VALUES (@p0, '0110599520000001234567')", sucursal.id)
+        sucursal.id = CInt(Datos.Ejecutar("INSERT INTO entidad (apellido) VALUES ('CASA CENTRAL')"))
+        Datos.Ejecutar("INSERT INTO entidad_cuenta (entidad_id, cbu) VALUES (@p0, '0110599520000001234567')", sucursal.id)
         Dim fiscal = Conectar(pv)
         Dim cli = Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-1", 1)
         cli.setAdicional("CARACT_AFIP_FCE", "SI")
         ' Above the FCE minimum (100000) to an enrolled client: a Factura de Crédito Electrónica A.
         Dim f = Datos.Factura(pv, cli, "A", "VENTA", Datos.Linea("TORNO", 242000, 1, 21))
         Assert.Equal("0009-00000001", fiscal.FacturaFiscal(f))
-        Dim g = Guardada(f.id)
+        Dim g = Datos.Guardada(f.id)
         Assert.Equal("201", g.getAdicional("fe_codigo_comprobante"))
         Dim det = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(g.fe_request).FeDetReq(0)
         Assert.Equal(Date.Today.AddDays(30).ToString("yyyyMMdd"), det.FchVtoPago)
@@ -206,16 +185,16 @@ Public Class EFacturaTests
             Dim p As New factura_impuesto With {.importe = 3, .Impuesto = New impuesto With {.nombre = "IIBB SANTA FE"}}
             p.setAdicional("PORCENTAJE", "3")
             f.lst_FacturaImpuesto.Add(p)
-            Ejecutar("INSERT INTO parametro (nombre, valor, descripcion) VALUES ('ES AGENTE DE PERCEPCION', 'SI', '') ON DUPLICATE KEY UPDATE valor = 'SI'")
+            Datos.Ejecutar("INSERT INTO parametro (nombre, valor, descripcion) VALUES ('ES AGENTE DE PERCEPCION', 'SI', '') ON DUPLICATE KEY UPDATE valor = 'SI'")
         Else
             l.suntuario = 8 ' 129 = net 100 + IVA 21 + impuestos internos 8
         End If
         Try
             Assert.Equal(pv.nro.ToString("0000") & "-00000001", fiscal.FacturaFiscal(f))
         Finally
-            Ejecutar("UPDATE parametro SET valor = 'NO' WHERE nombre = 'ES AGENTE DE PERCEPCION'")
+            Datos.Ejecutar("UPDATE parametro SET valor = 'NO' WHERE nombre = 'ES AGENTE DE PERCEPCION'")
         End Try
-        Dim det = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(Guardada(f.id).fe_request).FeDetReq(0)
+        Dim det = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(Datos.Guardada(f.id).fe_request).FeDetReq(0)
         Assert.Equal(If(percepcion, "7 3 3", "4 8 0"), String.Join(" ", det.Tributos.Select(Function(t) $"{t.Id} {t.Importe:0.##} {t.Alic:0.##}")))
         Assert.Equal({100.0, 21.0, If(percepcion, 124.0, 129.0)}, {det.ImpNeto, det.ImpIVA, det.ImpTotal})
     End Sub
@@ -227,7 +206,7 @@ Public Class EFacturaTests
         f.nro_factura = "0008-00000042"
         Dim ws As New ClsWsfev1
         ws.ActuallizarFacturaConDatosFE(f, "{""pedido"":1}", "{""respuesta"":1}", "71234567890123", "20260110", "8", "42", "20260101120000", "6")
-        Dim g = Guardada(f.id)
+        Dim g = Datos.Guardada(f.id)
         Assert.Equal({"0008-00000042", "{""pedido"":1}", "{""respuesta"":1}"}, {g.nro_factura, g.fe_request, g.fe_response})
         Assert.Equal({"71234567890123", "20260110", "8", "42", "20260101120000", "6"},
                      {"fe_cae", "fe_cae_vto", "fe_pto_vta", "fe_nro_factura", "fe_fecha_proceso", "fe_codigo_comprobante"}.Select(Function(k) g.getAdicional(k)))
@@ -236,8 +215,8 @@ Public Class EFacturaTests
     <Fact>
     Public Sub J4_ConsultarComprobantes_DevuelveElComprobanteOtorgado()
         Dim pv = Datos.PtoVta(4, "E")
-        Dim entidadId = Ejecutar("INSERT INTO entidad (apellido, nombre, tipo_documento, cuil, iva) VALUES ('LOPEZ', 'MARTA', 'CUIT', '27-28033514-8', 'RESPONSABLE INSCRIPTO')")
-        Ejecutar("INSERT INTO cliente (entidad_id) VALUES (@p0)", entidadId)
+        Dim entidadId = Datos.Ejecutar("INSERT INTO entidad (apellido, nombre, tipo_documento, cuil, iva) VALUES ('LOPEZ', 'MARTA', 'CUIT', '27-28033514-8', 'RESPONSABLE INSCRIPTO')")
+        Datos.Ejecutar("INSERT INTO cliente (entidad_id) VALUES (@p0)", entidadId)
         Dim fiscal = Conectar(pv)
         Dim f = Datos.Factura(pv, Datos.Cliente("RESPONSABLE INSCRIPTO", "27-28033514-8", 1), "A", "VENTA", Datos.Linea("ACEITE", 242, 1, 21))
         Assert.Equal("0004-00000001", fiscal.FacturaFiscal(f))
@@ -248,7 +227,7 @@ Public Class EFacturaTests
         Assert.Equal(CStr(Date.Today), cbte.v_CbteFch)
         Assert.Equal("00000001", cbte.v_CbteDesde)
         Assert.Equal("0004-00000001", cbte.v_CbteNroConPtoVta)
-        Assert.Equal(Guardada(f.id).getAdicional("fe_cae"), cbte.CodAutorizacion)
+        Assert.Equal(Datos.Guardada(f.id).getAdicional("fe_cae"), cbte.CodAutorizacion)
         Assert.Equal(242D, cbte.ImpTotal)
         ' No factura loaded: the client is looked up by the voucher's document.
         Assert.Equal("LOPEZ MARTA", cbte.v_Cliente)
@@ -262,7 +241,7 @@ Public Class EFacturaTests
                               Datos.Linea("YERBA", 121, 2, 21, 24.2D), Datos.Linea("PAN", 110.5D, 1, 10.5D))
         Assert.Equal("0005-00000001", fiscal.FacturaFiscal(f))
 
-        Dim g = Guardada(f.id)
+        Dim g = Datos.Guardada(f.id)
         Dim fe As New factura_electronica(g)
         Assert.Equal(g.getAdicional("fe_cae"), fe.fe_CAE)
         Assert.Equal(Date.ParseExact(g.getAdicional("fe_cae_vto"), "yyyyMMdd", Nothing), fe.fe_CAEVto)

@@ -6,14 +6,9 @@ Imports modEntities
 ''' </summary>
 Public Class EpsonTicketTests
 
-    Private Shared ReadOnly RutaJournal As String = If(String.IsNullOrEmpty(Environment.GetEnvironmentVariable("EPSON_FISCAL_JOURNAL")),
-        IO.Path.Combine(IO.Path.GetTempPath, "epson_fiscal_journal.txt"), Environment.GetEnvironmentVariable("EPSON_FISCAL_JOURNAL"))
-
     ''' <summary>The text the printer appended to its journal while accion ran.</summary>
     Private Shared Function Impreso(accion As Action) As String
-        Dim antes = If(IO.File.Exists(RutaJournal), IO.File.ReadAllText(RutaJournal).Length, 0)
-        accion()
-        Return If(IO.File.Exists(RutaJournal), IO.File.ReadAllText(RutaJournal), "").Substring(antes)
+        Return Datos.Impreso("EPSON_FISCAL_JOURNAL", "epson_fiscal_journal.txt", accion)
     End Function
 
     Private Shared Function PtoVta(nro As Integer) As pto_vta

@@ -20,14 +20,7 @@ Public Class ImpresoraSpiTests
 
     ''' <summary>What the printer's journal got while accion ran.</summary>
     Private Shared Function Impreso(accion As Action) As String
-        Dim ruta = If(Environment.GetEnvironmentVariable("SPI_FISCAL_JOURNAL"), Path.Combine(Path.GetTempPath, "spi_fiscal_journal.txt"))
-        Dim antes = If(File.Exists(ruta), New FileInfo(ruta).Length, 0)
-        accion()
-        If Not File.Exists(ruta) Then Return ""
-        Using fs As New FileStream(ruta, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-            fs.Seek(antes, SeekOrigin.Begin)
-            Return New StreamReader(fs).ReadToEnd
-        End Using
+        Return Datos.Impreso("SPI_FISCAL_JOURNAL", "spi_fiscal_journal.txt", accion)
     End Function
 
     Private Shared Function Renglones(texto As String, parte As String) As Integer

@@ -10,16 +10,6 @@ Public Class ModEntitiesTests
         Return New factura_linea With {.precio = precio, .cantidad = cantidad, .iva = iva, .bonificacion = bonificacion, .interes = interes}
     End Function
 
-    Private Shared Function Ejecutar(sql As String, ParamArray valores() As Object) As Long
-        Using cmd As New MySqlCommand(sql, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
-            For i = 0 To valores.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, valores(i))
-            Next
-            cmd.ExecuteNonQuery()
-            Return cmd.LastInsertedId
-        End Using
-    End Function
-
     <Fact>
     Public Sub Linea_ConBonificacionEInteres_SeparaElIva()
         ' 2 x 121 at 21%, less a discount of 24.20 and plus interest of 12.10 for the whole line,
@@ -99,8 +89,8 @@ Public Class ModEntitiesTests
     Public Sub Cliente_SeBuscaPorDocumentoYPorCuil()
         Dim doc As Long = 30000000 + New Random().Next(9000000)
         Dim cuil = "27-" & doc & "-4"
-        Dim entidadId = Ejecutar("INSERT INTO entidad (apellido, nombre, tipo_documento, nro_documento, cuil, iva) VALUES ('Gómez', 'Ana', 'D.N.I.', @p0, @p1, 'CONSUMIDOR FINAL')", doc.ToString, cuil)
-        Dim clienteId = Ejecutar("INSERT INTO cliente (entidad_id) VALUES (@p0)", entidadId)
+        Dim entidadId = Datos.Ejecutar("INSERT INTO entidad (apellido, nombre, tipo_documento, nro_documento, cuil, iva) VALUES ('Gómez', 'Ana', 'D.N.I.', @p0, @p1, 'CONSUMIDOR FINAL')", doc.ToString, cuil)
+        Dim clienteId = Datos.Ejecutar("INSERT INTO cliente (entidad_id) VALUES (@p0)", entidadId)
 
         Dim porDoc As New cliente
         porDoc.FillByNroDoc(doc)

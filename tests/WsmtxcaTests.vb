@@ -57,14 +57,7 @@ Public Class WsmtxcaTests
         Assert.NotEqual(0, dialogos)
         Assert.Equal(siguiente, UltimoAutorizado(40, 1))
 
-        Dim leida As New factura
-        Using cmd As New MySqlCommand("SELECT nro_factura, fe_response, adicionales FROM factura WHERE id = @id", ClsVariablesSesion.Instancia.getConn)
-            cmd.Parameters.AddWithValue("@id", f.id)
-            Using dr = cmd.ExecuteReader()
-                Assert.True(dr.Read())
-                leida.nro_factura = dr.GetString(0) : leida.fe_response = dr.GetString(1) : leida.adicionales = dr.GetString(2)
-            End Using
-        End Using
+        Dim leida = Datos.Guardada(f.id)
         Assert.Equal("0040-" & siguiente.ToString("00000000"), leida.nro_factura)
         Assert.Matches("^7\d{13}$", leida.getAdicional("fe_cae"))
         Assert.True(CDate(leida.getAdicional("fe_cae_vto")) >= f.fecha)
