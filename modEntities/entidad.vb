@@ -34,23 +34,17 @@ Public Class entidad
         End Get
     End Property
 
-    Private _lstEntidadCuenta As List(Of entidad_cuenta)
-    ''' <summary>The bank accounts of the entity, read from entidad_cuenta unless set.</summary>
-    Public Property lstEntidadCuenta As List(Of entidad_cuenta)
+    ''' <summary>The bank accounts of the entity, read from entidad_cuenta.</summary>
+    Public ReadOnly Property lstEntidadCuenta As List(Of entidad_cuenta)
         Get
-            If _lstEntidadCuenta Is Nothing Then
-                _lstEntidadCuenta = New List(Of entidad_cuenta)
-                Using dr = ClsVariablesSesion.Comando("SELECT id, cbu FROM entidad_cuenta WHERE entidad_id = @id ORDER BY id", "@id", id).ExecuteReader()
-                    While dr.Read()
-                        _lstEntidadCuenta.Add(New entidad_cuenta With {.id = dr.GetInt32(0), .cbu = dr.GetString(1)})
-                    End While
-                End Using
-            End If
-            Return _lstEntidadCuenta
+            Dim lst As New List(Of entidad_cuenta)
+            Using dr = ClsVariablesSesion.Comando("SELECT id, cbu FROM entidad_cuenta WHERE entidad_id = @id ORDER BY id", "@id", id).ExecuteReader()
+                While dr.Read()
+                    lst.Add(New entidad_cuenta With {.id = dr.GetInt32(0), .cbu = dr.GetString(1)})
+                End While
+            End Using
+            Return lst
         End Get
-        Set(value As List(Of entidad_cuenta))
-            _lstEntidadCuenta = value
-        End Set
     End Property
 End Class
 

@@ -29,16 +29,11 @@ Public Class pto_vta
         End Get
     End Property
 
-    Private _Certificado As certificado
-    ''' <summary>The certificate, read from the database by certificado_id unless set.</summary>
-    Public Property Certificado As certificado
+    ''' <summary>The certificate, read from the database by certificado_id.</summary>
+    Public ReadOnly Property Certificado As certificado
         Get
-            If _Certificado Is Nothing AndAlso certificado_id > 0 Then _Certificado = certificado.Cargar(certificado_id)
-            Return _Certificado
+            Return If(certificado_id > 0, certificado.Cargar(certificado_id), Nothing)
         End Get
-        Set(value As certificado)
-            _Certificado = value
-        End Set
     End Property
 End Class
 
@@ -72,16 +67,11 @@ Public Class empresa
     Public Property marca As String = ""
     Public Property certificado_id As Integer
 
-    Private _Certificado As certificado
-    ''' <summary>The certificate, read from the database by certificado_id unless set.</summary>
-    Public Property Certificado As certificado
+    ''' <summary>The certificate, read from the database by certificado_id.</summary>
+    Public ReadOnly Property Certificado As certificado
         Get
-            If _Certificado Is Nothing AndAlso certificado_id > 0 Then _Certificado = certificado.Cargar(certificado_id)
-            Return _Certificado
+            Return If(certificado_id > 0, certificado.Cargar(certificado_id), Nothing)
         End Get
-        Set(value As certificado)
-            _Certificado = value
-        End Set
     End Property
 End Class
 

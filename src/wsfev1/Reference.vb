@@ -1055,33 +1055,9 @@ Namespace wsfev1
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://ar.gov.afip.dif.FEV1/")>  _
     Partial Public Class FERecuperaLastCbteResponse
         
-        Private ptoVtaField As Integer
-        
-        Private cbteTipoField As Integer
-        
         Private cbteNroField As Integer
         
         Private errorsField As Err()
-        
-        Private eventsField As Evt()
-        
-        Public Property PtoVta() As Integer
-            Get
-                Return Me.ptoVtaField
-            End Get
-            Set
-                Me.ptoVtaField = value
-            End Set
-        End Property
-        
-        Public Property CbteTipo() As Integer
-            Get
-                Return Me.cbteTipoField
-            End Get
-            Set
-                Me.cbteTipoField = value
-            End Set
-        End Property
         
         Public Property CbteNro() As Integer
             Get
@@ -1099,16 +1075,6 @@ Namespace wsfev1
             End Get
             Set
                 Me.errorsField = value
-            End Set
-        End Property
-        
-        <System.Xml.Serialization.XmlArrayItemAttribute("Evt", IsNullable:=false)>  _
-        Public Property Events() As Evt()
-            Get
-                Return Me.eventsField
-            End Get
-            Set
-                Me.eventsField = value
             End Set
         End Property
     End Class
@@ -1165,8 +1131,6 @@ Namespace wsfev1
         
         Private errorsField As Err()
         
-        Private eventsField As Evt()
-        
         Public Property ResultGet() As FECompConsResponse
             Get
                 Return Me.resultGetField
@@ -1185,16 +1149,6 @@ Namespace wsfev1
                 Me.errorsField = value
             End Set
         End Property
-        
-        <System.Xml.Serialization.XmlArrayItemAttribute("Evt", IsNullable:=false)>  _
-        Public Property Events() As Evt()
-            Get
-                Return Me.eventsField
-            End Get
-            Set
-                Me.eventsField = value
-            End Set
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.8.9032.0"),  _
@@ -1209,30 +1163,13 @@ Namespace wsfev1
         ''' A voucher as FECompConsultar returns it: the request fields of FECAEDetRequest first, then
         ''' these. Not sealed: modFiscal.FECompConsResponse extends it.
         ''' </summary>
-        Private resultadoField As String
-        
         Private codAutorizacionField As String
         
-        Private emisionTipoField As String
-        
         Private fchVtoField As String
-        
-        Private fchProcesoField As String
-        
-        Private observacionesField As Obs()
         
         Private ptoVtaField As Integer
         
         Private cbteTipoField As Integer
-        
-        Public Property Resultado() As String
-            Get
-                Return Me.resultadoField
-            End Get
-            Set
-                Me.resultadoField = value
-            End Set
-        End Property
         
         Public Property CodAutorizacion() As String
             Get
@@ -1243,40 +1180,12 @@ Namespace wsfev1
             End Set
         End Property
         
-        Public Property EmisionTipo() As String
-            Get
-                Return Me.emisionTipoField
-            End Get
-            Set
-                Me.emisionTipoField = value
-            End Set
-        End Property
-        
         Public Property FchVto() As String
             Get
                 Return Me.fchVtoField
             End Get
             Set
                 Me.fchVtoField = value
-            End Set
-        End Property
-        
-        Public Property FchProceso() As String
-            Get
-                Return Me.fchProcesoField
-            End Get
-            Set
-                Me.fchProcesoField = value
-            End Set
-        End Property
-        
-        <System.Xml.Serialization.XmlArrayItemAttribute("Obs", IsNullable:=false)>  _
-        Public Property Observaciones() As Obs()
-            Get
-                Return Me.observacionesField
-            End Get
-            Set
-                Me.observacionesField = value
             End Set
         End Property
         
@@ -1354,8 +1263,6 @@ Namespace wsfev1
         
         Private errorsField As Err()
         
-        Private eventsField As Evt()
-        
         <System.Xml.Serialization.XmlArrayItemAttribute("CondicionIvaReceptor", IsNullable:=false)>  _
         Public Property ResultGet() As CondicionIvaReceptor()
             Get
@@ -1375,16 +1282,6 @@ Namespace wsfev1
                 Me.errorsField = value
             End Set
         End Property
-        
-        <System.Xml.Serialization.XmlArrayItemAttribute("Evt", IsNullable:=false)>  _
-        Public Property Events() As Evt()
-            Get
-                Return Me.eventsField
-            End Get
-            Set
-                Me.eventsField = value
-            End Set
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.8.9032.0"),  _
@@ -1397,8 +1294,6 @@ Namespace wsfev1
         Private idField As Integer
         
         Private descField As String
-        
-        Private cmp_ClaseField As String
         
         Public Property Id() As Integer
             Get
@@ -1415,15 +1310,6 @@ Namespace wsfev1
             End Get
             Set
                 Me.descField = value
-            End Set
-        End Property
-        
-        Public Property Cmp_Clase() As String
-            Get
-                Return Me.cmp_ClaseField
-            End Get
-            Set
-                Me.cmp_ClaseField = value
             End Set
         End Property
     End Class

@@ -1661,25 +1661,20 @@ Namespace wsmtxcaServicio
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
     Public Delegate Sub dummyCompletedEventHandler(ByVal sender As Object, ByVal e As dummyCompletedEventArgs)
     
+    ''' <summary>
+    ''' MTXCAService raises the *Completed events of its Async calls with these; this library
+    ''' makes only the blocking calls and reads no result from them, so each keeps its constructor
+    ''' alone.
+    ''' </summary>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code")>  _
     Public Class dummyCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As DummyResponseType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),DummyResponseType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -1691,47 +1686,9 @@ Namespace wsmtxcaServicio
     Public Class autorizarComprobanteCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As ResultadoSimpleType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),ResultadoSimpleType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property comprobanteResponse() As ComprobanteCAEResponseType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),ComprobanteCAEResponseType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayObservaciones() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(3),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(4),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -1743,33 +1700,9 @@ Namespace wsmtxcaServicio
     Public Class solicitarCAEACompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As CAEAResponseType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),CAEAResponseType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -1781,54 +1714,9 @@ Namespace wsmtxcaServicio
     Public Class informarComprobanteCAEACompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As ResultadoSimpleType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),ResultadoSimpleType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property fechaProceso() As Date
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),Date)
-            End Get
-        End Property
-        
-        Public ReadOnly Property comprobanteCAEAResponse() As ComprobanteCAEAResponseType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),ComprobanteCAEAResponseType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayObservaciones() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(3),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(4),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(5),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -1840,40 +1728,9 @@ Namespace wsmtxcaServicio
     Public Class consultarUltimoComprobanteAutorizadoCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property numeroComprobante() As Long
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),Long)
-            End Get
-        End Property
-        
-        Public ReadOnly Property numeroComprobanteSpecified() As Boolean
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),Boolean)
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(3),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -1885,40 +1742,9 @@ Namespace wsmtxcaServicio
     Public Class consultarComprobanteCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As ComprobanteType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),ComprobanteType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayObservaciones() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(3),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -1954,26 +1780,9 @@ Namespace wsmtxcaServicio
     Public Class consultarPuntosVentaCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As PuntoVentaType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),PuntoVentaType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -1985,26 +1794,9 @@ Namespace wsmtxcaServicio
     Public Class consultarPuntosVentaCAECompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As PuntoVentaType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),PuntoVentaType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -2016,26 +1808,9 @@ Namespace wsmtxcaServicio
     Public Class consultarPuntosVentaCAEACompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As PuntoVentaType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),PuntoVentaType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -2047,47 +1822,9 @@ Namespace wsmtxcaServicio
     Public Class informarCAEANoUtilizadoCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As ResultadoSimpleType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),ResultadoSimpleType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property CAEA() As Long
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),Long)
-            End Get
-        End Property
-        
-        Public ReadOnly Property fechaProceso() As Date
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),Date)
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(3),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(4),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -2099,54 +1836,9 @@ Namespace wsmtxcaServicio
     Public Class informarCAEANoUtilizadoPtoVtaCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As ResultadoSimpleType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),ResultadoSimpleType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property CAEA() As Long
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),Long)
-            End Get
-        End Property
-        
-        Public ReadOnly Property numeroPuntoVenta() As Integer
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),Integer)
-            End Get
-        End Property
-        
-        Public ReadOnly Property fechaProceso() As Date
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(3),Date)
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(4),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(5),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -2158,33 +1850,9 @@ Namespace wsmtxcaServicio
     Public Class consultarPtosVtaCAEANoInformadosCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As PuntoVentaType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),PuntoVentaType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -2196,33 +1864,9 @@ Namespace wsmtxcaServicio
     Public Class consultarCAEACompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As CAEAResponseType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),CAEAResponseType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -2234,33 +1878,9 @@ Namespace wsmtxcaServicio
     Public Class consultarCAEAEntreFechasCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As CAEAResponseType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),CAEAResponseType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -2272,47 +1892,9 @@ Namespace wsmtxcaServicio
     Public Class autorizarAjusteIVACompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As ResultadoSimpleType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),ResultadoSimpleType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property comprobanteResponse() As ComprobanteCAEResponseType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),ComprobanteCAEResponseType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayObservaciones() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(3),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(4),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -2324,54 +1906,9 @@ Namespace wsmtxcaServicio
     Public Class informarAjusteIVACAEACompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As ResultadoSimpleType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),ResultadoSimpleType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property fechaProceso() As Date
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),Date)
-            End Get
-        End Property
-        
-        Public ReadOnly Property comprobanteCAEAResponse() As ComprobanteCAEAResponseType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),ComprobanteCAEAResponseType)
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayObservaciones() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(3),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(4),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(5),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -2383,26 +1920,9 @@ Namespace wsmtxcaServicio
     Public Class consultarTiposDatosAdicionalesCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9032.0")>  _
@@ -2414,33 +1934,9 @@ Namespace wsmtxcaServicio
     Public Class consultarActividadesVigentesCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
         
-        Private results() As Object
-        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
-            Me.results = results
         End Sub
-        
-        Public ReadOnly Property Result() As ActividadVigenteType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),ActividadVigenteType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property arrayErrores() As CodigoDescripcionType()
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(1),CodigoDescripcionType())
-            End Get
-        End Property
-        
-        Public ReadOnly Property evento() As CodigoDescripcionType
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(2),CodigoDescripcionType)
-            End Get
-        End Property
     End Class
 
 End Namespace
