@@ -10,7 +10,7 @@ flock 9
 if ! mysqladmin ping --silent 2>/dev/null; then
   mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld 2>/dev/null || true
   [ -d /var/lib/mysql/mysql ] || mysql_install_db --user=mysql >/dev/null
-  (mysqld_safe --bind-address=127.0.0.1 >/dev/null 2>&1 &)
+  (mysqld_safe --bind-address=127.0.0.1 >/dev/null 2>&1 9>&- &)
   for i in $(seq 60); do mysqladmin ping --silent 2>/dev/null && break; sleep 1; done
 fi
 mysql -uroot <<'SQL'
