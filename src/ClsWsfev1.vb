@@ -185,8 +185,8 @@ Public Class ClsWsfev1
                 Dim diasVencFCE As String
                 If esFacturaCredito Then
                     ' ClaseComprobante reads only the last character of tipo, so adding the "C"
-                    ' prefix keeps the class used in the receptor IVA check.
-                    _factura.tipo = "C" & _factura.tipo
+                    ' prefix keeps the class used in the receptor IVA check. A retry keeps the one prefix.
+                    If _factura.tipo.Length = 1 Then _factura.tipo = "C" & _factura.tipo
                     'Para las factura de credito, se debe modificar el vencimiento de la factura (agregar dias al vencimiento)
                     diasVencFCE = parametro.GetValor("DIAS VENCIMIENTO FCE", "30",
                                           "Dias minimos de vencimiento para Facturas de Credito Electronica. " &
@@ -216,7 +216,7 @@ Public Class ClsWsfev1
                 ' after this point is multiplied by _InvertirTotales, so these vouchers are sent with
                 ' negated totals. This must be set before the amounts and the Cargar* helpers below run.
                 _InvertirTotales = 1
-                If {"3", "8", "203", "208", "13"}.Contains(CStr(.CbteTipo)) Then
+                If {"3", "8", "203", "208", "13", "53", "213"}.Contains(CStr(.CbteTipo)) Then
                     'Nota de credito o devolucion
                     _InvertirTotales = -1
 
@@ -275,13 +275,13 @@ Public Class ClsWsfev1
                 'Redondear valores a 2 decimales
                 .ImpTotal = Redondear(_factura.v_TotalFactura) * _InvertirTotales
 
-                ' For these types no VAT breakdown is sent. The whole total goes into ImpNeto, and
-                ' the Iva array is skipped further down, so the base-sum check is not applied.
-                If {"11", "12", "13"}.Contains(CStr(cabecera.CbteTipo)) Then 'Monotibutista, calcular el IVA adicionandolo al subtotal!
+                ' For these types no VAT breakdown is sent. The total less the tributos goes into
+                ' ImpNeto, and the Iva array is skipped further down, so the base-sum check is not applied.
+                If {"11", "12", "13", "211", "212", "213"}.Contains(CStr(cabecera.CbteTipo)) Then 'Monotibutista, calcular el IVA adicionandolo al subtotal!
                     .ImpTotConc = 0
                     .ImpOpEx = 0
                     .ImpIVA = 0
-                    .ImpNeto = .ImpTotal
+                    .ImpNeto = .ImpTotal - .ImpTrib
                 Else
                     .ImpNeto = Redondear(ImporteTotalGravado()) * _InvertirTotales
                     .ImpTotConc = Redondear(ImporteTotalNOGravado()) * _InvertirTotales
@@ -301,17 +301,16 @@ Public Class ClsWsfev1
                 If {"2", "3", "7", "8", "12", "13", "52", "53", "202", "203", "207", "208", "212", "213"}.Contains(CStr(cabecera.CbteTipo)) Then 'si es NC o ND 
                     .CbtesAsoc = CargarArrayComprobanteAsociado()
                 End If
-                If Not {"11", "12", "13"}.Contains(CStr(cabecera.CbteTipo)) Then
+                If Not {"11", "12", "13", "211", "212", "213"}.Contains(CStr(cabecera.CbteTipo)) Then
                     .Iva = CargarArrayIva()
                 End If
                 .Tributos = CargarArrayTributos()
 
 
-                ' Replaces the array from CargarArrayTributos instead of adding to it. ImpTrib
-                ' counts both the suntuario amount and the invoice taxes, and the tributo check
-                ' compares ImpTrib with this array's sum.
+                ' Adds to the array from CargarArrayTributos: ImpTrib counts both the suntuario
+                ' amount and the invoice taxes, and the tributo check compares ImpTrib with this array's sum.
                 If cfg_Configuracion.Param_ES_AGENTE_DE_PERCEPCION AndAlso _factura.lst_FacturaImpuesto.Any Then
-                    .Tributos = CargarArrayImpuestosIIBB()
+                    .Tributos = If(.Tributos, {}).Concat(CargarArrayImpuestosIIBB()).ToArray()
                 End If
 
                 ' Incluye datos en factura con comprobantes MiPyme (Factura de Crédito Electrónica). Es obligatorio informar datos en matriz 'Opcionales'. Cada número de opcional debe contener una sola ocurrencia. Si solo desea informar Ref Comercial, envíe unicamente ese Opcional.

@@ -152,42 +152,53 @@ Public Class EFacturaTests
         Assert.Equal("", Datos.Guardada(nc.id).getAdicional("fe_cae"))
     End Sub
 
-    <Fact>
-    Public Sub J3_FacturaFiscal_FacturaDeCreditoMiPyme_LlevaOpcionalesYVencimiento()
-        Dim pv = Datos.PtoVta(9, "E")
-        Dim sucursal = ClsVariablesSesion.Instancia.Sucursal.Entidad
-        sucursal.id = CInt(Datos.Ejecutar("INSERT INTO entidad (apellido) VALUES ('CASA CENTRAL')"))
-        Datos.Ejecutar("INSERT INTO entidad_cuenta (entidad_id, cbu) VALUES (@p0, '0110599520000001234567')", sucursal.id)
+    <Theory>
+    <InlineData("A", 9, 201)>
+    <InlineData("C", 12, 211)>
+    Public Sub J3_FacturaFiscal_FacturaDeCreditoMiPyme_LlevaOpcionalesYVencimiento(letra As String, nro As Integer, codigo As Integer)
+        Dim pv = Datos.PtoVta(nro, "E")
         Dim fiscal = Conectar(pv)
         Dim cli = Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-1", 1)
         cli.setAdicional("CARACT_AFIP_FCE", "SI")
-        ' Above the FCE minimum (100000) to an enrolled client: a Factura de Crédito Electrónica A.
-        Dim f = Datos.Factura(pv, cli, "A", "VENTA", Datos.Linea("TORNO", 242000, 1, 21))
-        Assert.Equal("0009-00000001", fiscal.FacturaFiscal(f))
+        ' Above the FCE minimum (100000) to an enrolled client: a Factura de Crédito Electrónica.
+        Dim f = Datos.Factura(pv, cli, letra, "VENTA", Datos.Linea("TORNO", 242000, 1, 21))
+        ' Refused while the branch has no CBU, then sent again once it has one.
+        Assert.Equal("", fiscal.FacturaFiscal(f))
+        Assert.Contains("Es necesario indicar el CBU", fiscal.oFiscalElectronica.Errmensaje)
+        Dim sucursal = ClsVariablesSesion.Instancia.Sucursal.Entidad
+        sucursal.id = CInt(Datos.Ejecutar("INSERT INTO entidad (apellido) VALUES ('CASA CENTRAL')"))
+        Datos.Ejecutar("INSERT INTO entidad_cuenta (entidad_id, cbu) VALUES (@p0, '0110599520000001234567')", sucursal.id)
+        Assert.Equal(nro.ToString("0000") & "-00000001", fiscal.FacturaFiscal(f))
+        Assert.Equal("C" & letra, f.tipo)
         Dim g = Datos.Guardada(f.id)
-        Assert.Equal("201", g.getAdicional("fe_codigo_comprobante"))
+        Assert.Equal(CStr(codigo), g.getAdicional("fe_codigo_comprobante"))
+        Assert.Equal(letra, FeTablas.GetLetraTipoComprobante(f, codigo))
         Dim det = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(g.fe_request).FeDetReq(0)
         Assert.Equal(Date.Today.AddDays(30).ToString("yyyyMMdd"), det.FchVtoPago)
         Assert.Equal({"23=" & f.id, "2101=0110599520000001234567", "2102=MODFISCAL-PRUEBA", "27=SCA"}, det.Opcionales.Select(Function(o) o.Id & "=" & o.Valor))
+        ' Class C carries no IVA breakdown: the whole total is its net.
+        Assert.Equal(If(letra = "C", {242000.0, 0.0}, {200000.0, 42000.0}), {det.ImpNeto, det.ImpIVA})
+        Assert.Equal(letra = "C", det.Iva Is Nothing)
     End Sub
 
     <Theory>
-    <InlineData(False)>
-    <InlineData(True)>
-    Public Sub J3_FacturaFiscal_SuntuarioOPercepcionIIBB_VanEnTributos(percepcion As Boolean)
-        Dim pv = Datos.PtoVta(If(percepcion, 11, 10), "E")
+    <InlineData(10, "B", True, False)>
+    <InlineData(11, "B", False, True)>
+    <InlineData(14, "B", True, True)>
+    <InlineData(15, "C", False, True)>
+    Public Sub J3_FacturaFiscal_SuntuarioOPercepcionIIBB_VanEnTributos(nro As Integer, letra As String, suntuario As Boolean, percepcion As Boolean)
+        Dim pv = Datos.PtoVta(nro, "E")
         Dim fiscal = Conectar(pv)
-        Dim l = Datos.Linea("VINO", 129, 1, 21)
-        Dim f = Datos.Factura(pv, ConsumidorFinal(), "B", "VENTA", l)
+        ' 121 is net 100 + IVA 21; impuestos internos (suntuario 8 %) add 8.
+        Dim l = Datos.Linea("VINO", If(suntuario, 129, 121), 1, 21)
+        If suntuario Then l.suntuario = 8
+        Dim f = Datos.Factura(pv, ConsumidorFinal(), letra, "VENTA", l)
         If percepcion Then
-            ' 121 (net 100 at 21 %) and a 3 % IIBB perception, collected as an agent.
-            l.precio = 121
+            ' A 3 % IIBB perception, collected as an agent.
             Dim p As New factura_impuesto With {.importe = 3, .Impuesto = New impuesto With {.nombre = "IIBB SANTA FE"}}
             p.setAdicional("PORCENTAJE", "3")
             f.lst_FacturaImpuesto.Add(p)
             Datos.Ejecutar("INSERT INTO parametro (nombre, valor, descripcion) VALUES ('ES AGENTE DE PERCEPCION', 'SI', '') ON DUPLICATE KEY UPDATE valor = 'SI'")
-        Else
-            l.suntuario = 8 ' 129 = net 100 + IVA 21 + impuestos internos 8
         End If
         Try
             Assert.Equal(pv.nro.ToString("0000") & "-00000001", fiscal.FacturaFiscal(f))
@@ -195,8 +206,26 @@ Public Class EFacturaTests
             Datos.Ejecutar("UPDATE parametro SET valor = 'NO' WHERE nombre = 'ES AGENTE DE PERCEPCION'")
         End Try
         Dim det = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(Datos.Guardada(f.id).fe_request).FeDetReq(0)
-        Assert.Equal(If(percepcion, "7 3 3", "4 8 0"), String.Join(" ", det.Tributos.Select(Function(t) $"{t.Id} {t.Importe:0.##} {t.Alic:0.##}")))
-        Assert.Equal({100.0, 21.0, If(percepcion, 124.0, 129.0)}, {det.ImpNeto, det.ImpIVA, det.ImpTotal})
+        Assert.Equal({If(suntuario, "4 8 0", ""), If(percepcion, "7 3 3", "")}.Where(Function(t) t <> ""), det.Tributos.Select(Function(t) $"{t.Id} {t.Importe:0.##} {t.Alic:0.##}"))
+        ' Class C carries no IVA: its net is the total less the tributos.
+        Dim total = 121.0 + If(suntuario, 8, 0) + If(percepcion, 3, 0)
+        Assert.Equal(If(letra = "C", {121.0, 0.0, total}, {100.0, 21.0, total}), {det.ImpNeto, det.ImpIVA, det.ImpTotal})
+    End Sub
+
+    <Fact>
+    Public Sub J3_FacturaFiscal_NotaDeCreditoM_SeEnviaEnPositivo()
+        Dim pv = Datos.PtoVta(13, "E")
+        Dim fiscal = Conectar(pv)
+        Dim ri = Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-1", 1)
+        Dim fm = Datos.Factura(pv, ri, "M", "VENTA", Datos.Linea("ACEITE", 12100, 1, 21))
+        Assert.Equal("0013-00000001", fiscal.FacturaFiscal(fm))
+        Dim nc = Datos.Factura(pv, ri, "M", "NOTA DE CREDITO", Datos.Linea("ACEITE", -12100, 1, 21))
+        nc.lst_FacturaLinea(0).CredDeb.Factura_linea = fm.lst_FacturaLinea(0)
+        Assert.Equal("0013-00000001", fiscal.FacturaFiscal(nc))
+        Dim g = Datos.Guardada(nc.id)
+        Assert.Equal("53", g.getAdicional("fe_codigo_comprobante"))
+        Dim det = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(g.fe_request).FeDetReq(0)
+        Assert.Equal({10000.0, 2100.0, 12100.0}, {det.ImpNeto, det.ImpIVA, det.ImpTotal})
     End Sub
 
     <Fact>
