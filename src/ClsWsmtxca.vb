@@ -81,7 +81,7 @@ Public Class ClsWsmtxca
             .numeroDocumentoSpecified = True
 
             Dim totFac = _factura.v_TotalFactura
-            Dim ImpSunt = _factura.v_TotalSuntuario
+            Dim ImpSunt = _factura.v_TotalSuntuarioNeto
 
             .importeGravado = Redon(ImporteTotalGravado) 'Neto Grabado
 
@@ -233,10 +233,10 @@ Public Class ClsWsmtxca
                 Group By suntuario = d.suntuario
                     Into Group
                 Where suntuario <> 0
-                Select suntuario = Group.First.suntuario, imp = Group.Sum(Function(x) CDec(x.TotSuntuarioPeso))).ToList
+                Select suntuario = Group.First.suntuario, imp = Group.Sum(Function(x) CDec(x.TotSuntuarioPeso - x.TotSuntuarioBonif))).ToList
 
             ' Every entry gets the same code from GetOtrosTributo("", 0), and its amount is the
-            ' sum of TotSuntuarioPeso for one suntuario rate.
+            ' sum of TotSuntuarioPeso less TotSuntuarioBonif for one suntuario rate.
             Dim Arraytributo(TotalesporSuntuario.Count) As OtroTributoType
             iCount = 0
             For Each otTributo In TotalesporSuntuario

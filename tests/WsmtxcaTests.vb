@@ -68,6 +68,22 @@ Public Class WsmtxcaTests
     End Sub
 
     <Fact>
+    Public Sub FacturaA_SuntuarioConBonificacion_EnviaLosOtrosTributosNetos()
+        Dim pv = Datos.PtoVta(42, "E")
+        ' 1460 is net 1000 + IVA 210 + suntuario 250 (25 %); the 146 off the line takes 25 of the suntuario.
+        Dim licor = Datos.Linea("LICOR", 1460, 2, 21, 146)
+        licor.suntuario = 25
+        Dim f = Datos.Factura(pv, Datos.Cliente("RESPONSABLE INSCRIPTO", "30-70000000-8", 1), "A", "VENTA", licor, Datos.Linea("ARROZ", 121, 1, 21))
+        Dim ws = Conectar()
+        Dim dialogos As Integer
+
+        Assert.True(Emitir(ws, f, dialogos), ws.Errmensaje)
+        Dim enviado = JObject.Parse(Datos.Guardada(f.id).fe_response)
+        Assert.Equal(475D, enviado("importeOtrosTributos").Value(Of Decimal))
+        Assert.Equal(475D, enviado("arrayOtrosTributos")(0)("importe").Value(Of Decimal))
+    End Sub
+
+    <Fact>
     Public Sub TipoDeDocumentoSinCodigoArca_SeRechazaSinAutorizarNiMostrarDialogo()
         Dim pv = Datos.PtoVta(41, "E")
         Dim cli = Datos.Cliente("CONSUMIDOR FINAL", "12345678")
