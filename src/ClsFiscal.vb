@@ -131,9 +131,7 @@ Public Class ClsFiscal
     Default ReadOnly Property inicializada(ByVal PtoVtaFiscal As fiscal) As Boolean
         Get
             Try
-                ' Substring(0, 1) throws on an empty TIPO_FACTURA, so that case also surfaces
-                ' as the library message below.
-                If PtoVtaFiscal.Pto_vta.getAdicional("TIPO_FACTURA").Substring(0, 1) = "E" Then
+                If PtoVtaFiscal.Pto_vta.v_FEWebService Then
                     Return FeInicializada
                 Else
                     Return oFiscal.LIF_FISCALIZADA
@@ -275,6 +273,8 @@ Public Class ClsFiscal
                 Select Case Entidad.iva
                     Case "CONSUMIDOR FINAL"
                         Return "1"
+                    Case "RESPONSABLE INSCRIPTO"
+                        Return "2"
                     Case "MONOTRIBUTISTA"
                         Return "6"
                     Case "EXTRANJERO"
@@ -1169,9 +1169,8 @@ Public Class ClsFiscal
             End If
         End If
 
-        ' A factura of tipo "T" replaces whatever document code was requested, including "NC"
-        ' and "ND", with "TI".
-        If Not _Factura Is Nothing AndAlso _Factura.tipo = "T" Then 'Si es ticket factural tengo que cambiar el tipo del comprobante
+        ' A factura of tipo "T" replaces the sale's document code with "TI"; its notes keep "NC" and "ND".
+        If Not _Factura Is Nothing AndAlso _Factura.tipo = "T" AndAlso Not {"NC", "ND"}.Contains(cTipoComprob) Then 'Si es ticket factural tengo que cambiar el tipo del comprobante
             cTipoComprob = "TI"
         End If
 

@@ -90,6 +90,10 @@ Public Class ImpresoraSpiTests
         Assert.Contains("Comprobante asociado: B0021-00000042", texto)
         Assert.Contains("1 x 100.00 YERBA 1KG (IVA 21%)", texto)
         Assert.Matches("TOTAL +121\.00", texto)
+        ' A tique's credit note (tipo T) prints as a note too, on the same counter.
+        texto = Impreso(Sub() nro = cf.TicketNotaCredito(Datos.Factura(pv, cli, "T", "NOTA DE CREDITO", Datos.Linea("YERBA 1KG", -121, 1, 21)), "T", "0021-00000043"))
+        Assert.Equal(CStr(ultNc + 2), nro)
+        Assert.Contains($"NOTA DE CREDITO B (NC)  Nro {ultNc + 2:00000000}", texto)
 
         Dim nd = ConPago(Datos.Factura(pv, cli, "B", "NOTA DE DEBITO", Datos.Linea("INTERES POR MORA", 60.5D, 1, 21)), Datos.Pago("EFECTIVO", "EFECTIVO", 60.5D))
         Dim ultNd = cf.getUltimoNroFactura(nd)
@@ -143,6 +147,7 @@ Public Class ImpresoraSpiTests
         Assert.Contains($"REMITO (RM)  Nro {ult + 1:00000000}", texto)
         Assert.Contains("SUCURSAL CENTRO", texto)
         Assert.Contains("Remito: 0024-00000031", texto)
+        Assert.Contains("Resp. IVA: 2", texto)
         Assert.Contains("3 x 50.00 TORNILLO 6MM (IVA 0%) 7790001 DEPOSITO 1", texto)
         Assert.Equal("SUCURSAL CENTRO", cf.Cabecera_Lee(pv.PtoVtaFiscal, 1))
         Assert.Equal("", cf.Cabecera_Lee(pv.PtoVtaFiscal, 99))
@@ -194,13 +199,17 @@ Public Class ImpresoraSpiTests
 
     <Fact>
     Public Sub ControlarSiTieneFiscal_SinPuerto_FalseConElMensaje_ConPuerto_True()
-        Dim pv = Datos.PtoVta(25, "FC", "HASAR", "", "9600")
+        ' No TIPO_FACTURA: the printer's own documents (FC), as FacturaFiscal takes it.
+        Dim pv = Datos.PtoVta(25, "", "HASAR", "", "9600")
         Dim cf As New ClsFiscal
         Assert.False(cf.ControlarSiTieneFiscal(pv.PtoVtaFiscal))
         Assert.Equal("No se pudo establecer la comunicación con la Impresora Fiscal.", cf.oFiscalElectronica.Errmensaje)
         ' A failed attempt does not hold the next one back.
         pv.PtoVtaFiscal.puerto = "1"
         Assert.True(cf.ControlarSiTieneFiscal(pv.PtoVtaFiscal))
+        Dim f = Datos.Factura(pv, Datos.Cliente("CONSUMIDOR FINAL", "0"), "B", "VENTA", Datos.Linea("YERBA 1KG", 121, 1, 21))
+        Dim ult = cf.getUltimoNroFactura(f)
+        Assert.Contains($"FACTURA B (FC)  Nro {ult + 1:00000000}", Impreso(Sub() cf.FacturaFiscal(f)))
     End Sub
 
     <Fact>
