@@ -87,36 +87,41 @@ Public Class EFacturaTests
         Assert.Equal("Arca respondió con errores: 601 - CUIT representada no incluida en Token (30712345671)", res.Msg)
     End Sub
 
-    <Fact>
-    Public Sub J3_FacturaFiscal_AutorizaFacturaBFacturaAYSuNotaDeCredito()
-        Dim pv = Datos.PtoVta(3, "E")
+    <Theory>
+    <InlineData(3, "A", 1, 3)>
+    <InlineData(13, "M", 51, 53)>
+    Public Sub J3_FacturaFiscal_AutorizaFacturaBFacturaAOMYSuNotaDeCredito(nro As Integer, letra As String, codigo As Integer, codigoNc As Integer)
+        Dim pv = Datos.PtoVta(nro, "E")
         Dim fiscal = Conectar(pv)
+        Dim numero = Function(n As Integer) $"{nro:0000}-{n:00000000}"
         Dim fb = Datos.Factura(pv, ConsumidorFinal(), "B", "VENTA",
                                Datos.Linea("YERBA", 121, 2, 21, 24.2D), Datos.Linea("PAN", 110.5D, 1, 10.5D))
-        Assert.Equal("0003-00000001", fiscal.FacturaFiscal(fb))
+        Assert.Equal(numero(1), fiscal.FacturaFiscal(fb))
         Dim ri = Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-1", 1)
-        Dim fa = Datos.Factura(pv, ri, "A", "VENTA", Datos.Linea("ACEITE", 242, 1, 21))
-        Assert.Equal("0003-00000001", fiscal.FacturaFiscal(fa))
-        Dim nc = Datos.Factura(pv, ri, "A", "NOTA DE CREDITO", Datos.Linea("ACEITE", -242, 1, 21))
+        Dim fa = Datos.Factura(pv, ri, letra, "VENTA", Datos.Linea("ACEITE", 242, 1, 21))
+        Assert.Equal(numero(1), fiscal.FacturaFiscal(fa))
+        Dim nc = Datos.Factura(pv, ri, letra, "NOTA DE CREDITO", Datos.Linea("ACEITE", -242, 1, 21))
         nc.lst_FacturaLinea(0).CredDeb.Factura_linea = fa.lst_FacturaLinea(0)
-        Assert.Equal("0003-00000001", fiscal.FacturaFiscal(nc))
+        Assert.Equal(numero(1), fiscal.FacturaFiscal(nc))
 
         For Each f In {fb, fa, nc}
             Dim g = Datos.Guardada(f.id)
             Assert.Equal(f.nro_factura, g.nro_factura)
             Assert.Equal(14, g.getAdicional("fe_cae").Length)
             Assert.Equal(8, g.getAdicional("fe_cae_vto").Length)
-            Assert.Equal("3", g.getAdicional("fe_pto_vta"))
+            Assert.Equal(CStr(nro), g.getAdicional("fe_pto_vta"))
             Assert.Equal("1", g.getAdicional("fe_nro_factura"))
             Assert.StartsWith(Date.Today.ToString("yyyyMMdd"), g.getAdicional("fe_fecha_proceso"))
             Assert.Contains(g.getAdicional("fe_cae"), g.fe_response)
         Next
-        Assert.Equal({"6", "1", "3"}, {fb, fa, nc}.Select(Function(f) Datos.Guardada(f.id).getAdicional("fe_codigo_comprobante")))
-        Dim asoc = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(Datos.Guardada(nc.id).fe_request).FeDetReq(0).CbtesAsoc.Single()
-        Assert.Equal({1L, 3L, 1L}, {CLng(asoc.Tipo), CLng(asoc.PtoVta), asoc.Nro})
+        Assert.Equal({"6", CStr(codigo), CStr(codigoNc)}, {fb, fa, nc}.Select(Function(f) Datos.Guardada(f.id).getAdicional("fe_codigo_comprobante")))
+        Dim det = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(Datos.Guardada(nc.id).fe_request).FeDetReq(0)
+        Assert.Equal({CLng(codigo), CLng(nro), 1L}, {CLng(det.CbtesAsoc.Single().Tipo), CLng(det.CbtesAsoc.Single().PtoVta), det.CbtesAsoc.Single().Nro})
+        ' The credit note is stored negative and sent positive.
+        Assert.Equal({200.0, 42.0, 242.0}, {det.ImpNeto, det.ImpIVA, det.ImpTotal})
 
         ' The same ClsFiscal goes on with an invoice after the credit note: its totals are sent positive.
-        Assert.Equal("0003-00000002", fiscal.FacturaFiscal(Datos.Factura(pv, ConsumidorFinal(), "B", "VENTA", Datos.Linea("PAN", 110.5D, 1, 10.5D))))
+        Assert.Equal(numero(2), fiscal.FacturaFiscal(Datos.Factura(pv, ConsumidorFinal(), "B", "VENTA", Datos.Linea("PAN", 110.5D, 1, 10.5D))))
     End Sub
 
     <Theory>
@@ -210,22 +215,6 @@ Public Class EFacturaTests
         ' Class C carries no IVA: its net is the total less the tributos.
         Dim total = 121.0 + If(suntuario, 8, 0) + If(percepcion, 3, 0)
         Assert.Equal(If(letra = "C", {121.0, 0.0, total}, {100.0, 21.0, total}), {det.ImpNeto, det.ImpIVA, det.ImpTotal})
-    End Sub
-
-    <Fact>
-    Public Sub J3_FacturaFiscal_NotaDeCreditoM_SeEnviaEnPositivo()
-        Dim pv = Datos.PtoVta(13, "E")
-        Dim fiscal = Conectar(pv)
-        Dim ri = Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-1", 1)
-        Dim fm = Datos.Factura(pv, ri, "M", "VENTA", Datos.Linea("ACEITE", 12100, 1, 21))
-        Assert.Equal("0013-00000001", fiscal.FacturaFiscal(fm))
-        Dim nc = Datos.Factura(pv, ri, "M", "NOTA DE CREDITO", Datos.Linea("ACEITE", -12100, 1, 21))
-        nc.lst_FacturaLinea(0).CredDeb.Factura_linea = fm.lst_FacturaLinea(0)
-        Assert.Equal("0013-00000001", fiscal.FacturaFiscal(nc))
-        Dim g = Datos.Guardada(nc.id)
-        Assert.Equal("53", g.getAdicional("fe_codigo_comprobante"))
-        Dim det = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(g.fe_request).FeDetReq(0)
-        Assert.Equal({10000.0, 2100.0, 12100.0}, {det.ImpNeto, det.ImpIVA, det.ImpTotal})
     End Sub
 
     <Fact>
