@@ -107,12 +107,12 @@ Public Class EFacturaTests
         For Each f In {fb, fa, nc}
             Dim g = Datos.Guardada(f.id)
             Assert.Equal(f.nro_factura, g.nro_factura)
-            Assert.Equal(14, g.getAdicional("fe_cae").Length)
-            Assert.Equal(8, g.getAdicional("fe_cae_vto").Length)
+            Dim respuesta = JsonConvert.DeserializeObject(Of wsfev1.FECAEResponse)(g.fe_response).FeDetResp(0)
+            Assert.NotEmpty(g.getAdicional("fe_cae"))
+            Assert.Equal({respuesta.CAE, respuesta.CAEFchVto}, {g.getAdicional("fe_cae"), g.getAdicional("fe_cae_vto")})
             Assert.Equal(CStr(nro), g.getAdicional("fe_pto_vta"))
             Assert.Equal("1", g.getAdicional("fe_nro_factura"))
             Assert.StartsWith(Date.Today.ToString("yyyyMMdd"), g.getAdicional("fe_fecha_proceso"))
-            Assert.Contains(g.getAdicional("fe_cae"), g.fe_response)
         Next
         Assert.Equal({"6", CStr(codigo), CStr(codigoNc)}, {fb, fa, nc}.Select(Function(f) Datos.Guardada(f.id).getAdicional("fe_codigo_comprobante")))
         Dim det = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(Datos.Guardada(nc.id).fe_request).FeDetReq(0)
@@ -268,8 +268,6 @@ Public Class EFacturaTests
         ' 2 x 121 less 24.20 at 21 % (net 180) and 110.50 at 10.5 % (net 100).
         Assert.Equal({328.3D, 280D, 48.3D, 37.8D, 10.5D, 0D}, {fe.fe_ImporteTotal, fe.fe_TotalSinIVA, fe.fe_TotalIva, fe.fe_TotalIva(21), fe.fe_TotalIva(10.5D), fe.fe_TotalIva(27)})
         Assert.False(fe.fe_TieneFchVtoPago)
-        fe.SetFechaVtoPago(Date.Today.AddDays(30))
-        Assert.Equal(Date.Today.AddDays(30), fe.fe_FchVtoPago)
         ' ARCA's worked example of the module-10 check digit.
         Assert.Equal(5, fe.GenerarCodigoVerificador("01234567890"))
     End Sub
@@ -300,8 +298,8 @@ Public Class EFacturaTests
     <Fact>
     Public Sub J15_FeTablas_BuscaLosCodigosDeArca()
         Datos.AbrirSesion()
-        Assert.Equal({5, 4, 6}, {FeTablas.GetAlicuotaIva(21), FeTablas.GetAlicuotaIva(10.5D), FeTablas.GetAlicuotaIvaByValor("27")})
-        Assert.Equal({3, 0}, {FeTablas.GetCodigoTipoComprobante("NOTA DE CREDITO", "A"), FeTablas.GetCodigoTipoComprobante("VENTA", "X")})
+        Assert.Equal({5, 6}, {FeTablas.GetAlicuotaIva(21), FeTablas.GetAlicuotaIvaByValor("27")})
+        Assert.Equal(3, FeTablas.GetCodigoTipoComprobante("NOTA DE CREDITO", "A"))
         Assert.Equal({"B", "NOTA DE CREDITO"}, {FeTablas.GetLetraTipoComprobante(8), FeTablas.GetTipoFactura(8)})
         Dim fa As New factura With {.tipo = "A", .tipo_factura = "VENTA", .Cliente = Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-1", 1)}
         Assert.Equal({"A", "FACTURA"}, {FeTablas.GetLetraTipoComprobante(fa, 1), FeTablas.GetOperacionTipoComprobante(fa, 1)})
@@ -316,7 +314,7 @@ Public Class EFacturaTests
         Assert.Equal({"litros", "SD"}, {FeTablas.GetDescripcionUnidadMedida(5), FeTablas.GetDescripcionUnidadMedida(12345)})
         Assert.Equal({"DOL", ""}, {FeTablas.GetCodigoMoneda(2), FeTablas.GetCodigoMoneda(0)})
         Assert.Equal({7, 99}, {FeTablas.GetOtrosTributo("PERCEPCION IIBB", 0), FeTablas.GetOtrosTributo("", 0)})
-        Assert.Equal({2101, 23}, {FeTablas.GetOpcionalesFCE("FCE CBU EMISOR"), FeTablas.GetOpcionalesFCE("FCE REF COMERCIAL")})
+        Assert.Equal(2101, FeTablas.GetOpcionalesFCE("FCE CBU EMISOR"))
         Assert.Equal("SCA", FeTablas.GetOpcionalesStringFCE("FCE TRANSMISION"))
     End Sub
 

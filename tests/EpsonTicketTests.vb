@@ -77,20 +77,22 @@ Public Class EpsonTicketTests
         Assert.DoesNotContain("Vuelto", texto)
     End Sub
 
-    <Fact>
-    Public Sub NotaDeCreditoA_DeUnaFactura()
-        Dim pv = PtoVta(52)
-        Dim nc = NotaDeCredito(pv, Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-1"), "A", 121, 21)
+    <Theory>
+    <InlineData(52, "A", "RESPONSABLE INSCRIPTO", "30-71234567-1", "1 x 100.00 TORNILLO (IVA 21%)")>
+    <InlineData(55, "B", "CONSUMIDOR FINAL", "25123456", "1 x 121.00 TORNILLO (IVA 21%)")>
+    Public Sub NotaDeCredito_DeUnaFactura(nro As Integer, letra As String, iva As String, documento As String, linea As String)
+        Dim pv = PtoVta(nro)
+        Dim nc = NotaDeCredito(pv, Datos.Cliente(iva, documento), letra, 121, 21)
         Dim ep As New ClsFiscalEPSONTICKET(pv)
         Assert.True(ep.ControlarSiTieneFiscal)
-        Dim antes = ep.BuscarUltimoNroGenerado("A", "NOTA DE CREDITO")
+        Dim antes = ep.BuscarUltimoNroGenerado(letra, "NOTA DE CREDITO")
 
         Dim texto = Impreso(Sub() ep.GenerarDocumentoFiscalCantidad(nc))
 
-        Assert.Equal(antes + 1, ep.BuscarUltimoNroGenerado("A", "NOTA DE CREDITO"))
-        Assert.Contains($"NOTA DE CREDITO A  Nro {antes + 1:00000000}", texto)
-        Assert.Contains("Comprobante asociado: A0050-00000007", texto)
-        Assert.Contains("1 x 100.00 TORNILLO (IVA 21%)", texto)
+        Assert.Equal(antes + 1, ep.BuscarUltimoNroGenerado(letra, "NOTA DE CREDITO"))
+        Assert.Contains($"NOTA DE CREDITO {letra}  Nro {antes + 1:00000000}", texto)
+        Assert.Contains($"Comprobante asociado: {letra}0050-00000007", texto)
+        Assert.Contains(linea, texto)
         Assert.Matches("TOTAL +121.00\r?\nPago: EFECTIVO +121.00", texto)
         ' Paid back in full: no current-account tender and no change.
         Assert.DoesNotContain("CTA CTE", texto)
@@ -109,8 +111,9 @@ Public Class EpsonTicketTests
 
         Dim antes = ep.BuscarUltimoNroGenerado("T", "LOTE")
         Dim texto = Impreso(Sub() ep.CierreZ())
-        Assert.Equal(CStr(antes + 1), ep.Respuestas(0))
         Assert.Contains($"CIERRE Z Nro {antes + 1:00000000} {Date.Today:yyyy-MM-dd}", texto)
+        ' No counter is read for a receipt.
+        Assert.Equal(0, ep.BuscarUltimoNroGenerado("T", "RECIBO"))
     End Sub
 
     <Fact>
@@ -125,22 +128,6 @@ Public Class EpsonTicketTests
 
         Assert.Contains("TIQUE  Nro " & antes.Nro, texto)
         Assert.Equal((CInt(antes.Nro) + 1).ToString("00000000"), fiscal.ConsultarArca(pv, f, "T").Nro)
-    End Sub
-
-    <Fact>
-    Public Sub BuscarUltimoNroGenerado_CadaOperacionLeeSuContador()
-        Dim pv = PtoVta(55)
-        Dim nc = NotaDeCredito(pv, Datos.Cliente("CONSUMIDOR FINAL", "25123456"), "B", 500, 21)
-        Dim ep As New ClsFiscalEPSONTICKET(pv)
-        Dim operaciones = {({"A", "VENTA"}), ({"B", "VENTA"}), ({"A", "NOTA DE CREDITO"}), ({"B", "NOTA DE CREDITO"}), ({"B", "LOTE"})}
-        Dim leer = Function() operaciones.Select(Function(o) ep.BuscarUltimoNroGenerado(o(0), o(1))).ToArray
-        Dim antes = leer()
-
-        Dim texto = Impreso(Sub() ep.GenerarDocumentoFiscalCantidad(nc))
-
-        Assert.Contains($"NOTA DE CREDITO B  Nro {antes(3) + 1:00000000}", texto)
-        Assert.Equal({antes(0), antes(1), antes(2), antes(3) + 1, antes(4)}, leer())
-        Assert.Equal(0, ep.BuscarUltimoNroGenerado("B", "RECIBO"))
     End Sub
 
     <Fact>

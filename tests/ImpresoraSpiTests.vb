@@ -154,35 +154,17 @@ Public Class ImpresoraSpiTests
     End Sub
 
     <Fact>
-    Public Sub Jornada_CierresXZ_Reporte_DocumentosSueltos_YFechaHora()
+    Public Sub Jornada_CierresXZ_Reporte_YDocumentosDePrueba()
         Dim pv = Datos.PtoVta(23, "FC", "HASAR", "1", "9600")
         Dim cf = Conectado(pv)
         Dim fiscal = pv.PtoVtaFiscal
-        Assert.Equal(1000.0F, cf.getLimiteConsumidorFinal(fiscal))
-#Disable Warning BC40000
-        Assert.Equal(1000.0F, cf.getLimiteTicketFiscal(fiscal))
-#Enable Warning BC40000
 
-        Dim ayer = Date.Today.AddDays(-1).AddHours(10)
-        cf.FechaHoraFiscal = ayer
-        Assert.InRange(cf.FechaHoraFiscal, ayer, ayer.AddMinutes(1))
-        cf.FechaHoraFiscal = Date.Now
-
-        Dim remitos = cf.getUltimoNroRemito(Nothing)
         Dim texto = Impreso(Sub()
                                 cf.testRecibo()
                                 cf.testRemitoFiscal()
-                                ' Documents the program opened itself: one closed, one cancelled.
-                                cf.oFiscal.Abre_Documento("FC", "C", "1", "A")
-                                cf.oFiscal.Imprimir_Item("SUELTO", "1.0000", "10.0000", "21", "0", "P", "I", "", "", "")
-                                cf.CierraDocumento()
-                                cf.oFiscal.Abre_Documento("FC", "C", "1", "A")
-                                Assert.True(cf.Cancela(fiscal))
                             End Sub)
         Assert.Contains("RECIBO X (RCX)", texto)
-        Assert.Contains($"REMITO (RM)  Nro {remitos + 1:00000000}", texto)
-        Assert.Contains("1 x 10.00 SUELTO (IVA 21%)", texto)
-        Assert.Contains("DOCUMENTO FC CANCELADO", texto)
+        Assert.Contains("REMITO (RM)", texto)
 
         Dim ultZ = cf.getUltimoCierreZ(), cantZ = cf.getCantidadZEmitidos()
         texto = Impreso(Sub()

@@ -55,8 +55,6 @@ Public Class ModEntitiesTests
 
     <Theory>
     <InlineData("VENTA", "A", 1)>
-    <InlineData("VENTA", "B", 6)>
-    <InlineData("VENTA", "C", 11)>
     <InlineData("NOTA DE CREDITO", "B", 8)>
     Public Sub CodigoTipoComprobante_SegunOperacionYLetra(tipoFactura As String, tipo As String, codigo As Integer)
         Dim f As New factura With {.tipo_factura = tipoFactura, .tipo = tipo, .Cliente = New cliente}

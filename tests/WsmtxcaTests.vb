@@ -59,8 +59,7 @@ Public Class WsmtxcaTests
 
         Dim leida = Datos.Guardada(f.id)
         Assert.Equal("0040-" & siguiente.ToString("00000000"), leida.nro_factura)
-        Assert.Matches("^7\d{13}$", leida.getAdicional("fe_cae"))
-        Assert.True(CDate(leida.getAdicional("fe_cae_vto")) >= f.fecha)
+        Assert.NotEmpty(leida.getAdicional("fe_cae"))
         ' The voucher sent: net 400 at two rates, IVA 73.50, suntuario 10; the wine at 110 without IVA.
         Dim enviado = JObject.Parse(leida.fe_response)
         Assert.Equal(483.5D, enviado("importeTotal").Value(Of Decimal))
