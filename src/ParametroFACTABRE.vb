@@ -243,7 +243,7 @@ Public Class ParametroFACTABRE
         Me.Var13LineaBienDeUso = "N"
 
         If F.Entidad.domicilio.Trim.Length > 40 Then
-            Me.Var14Domicilio = F.Entidad.domicilio.Substring(0, 39)
+            Me.Var14Domicilio = F.Entidad.domicilio.Substring(0, 40)
         Else
             ' An empty address is sent as "-", the default the printer fields call for when there
             ' is no data.

@@ -195,11 +195,13 @@ Public Class EpsonTicketTests
         Dim cli = Datos.Cliente("CONSUMIDOR FINAL", "25123456")
         cli.nombre = ""
         cli.apellido = String.Concat(Enumerable.Range(0, largo).Select(Function(i) ChrW(65 + i Mod 26)))
+        cli.domicilio = "RUTA NACIONAL 3 KM 2950, PARQUE INDUSTRIAL, NAVE 14"
         Dim p As New ParametroFACTABRE
 
         Assert.True(p.CargarDatosFactura(New factura With {.tipo = "B", .tipo_factura = "VENTA", .Cliente = cli}))
         Assert.Equal(cli.apellido.Substring(0, 40), p.Var09NombreComercial)
         Assert.Equal(cli.apellido.Substring(40, Math.Min(40, largo - 40)), p.Var10NombreComercial)
+        Assert.Equal("RUTA NACIONAL 3 KM 2950, PARQUE INDUSTRI", p.Var14Domicilio)
     End Sub
 
 End Class
