@@ -281,7 +281,7 @@ Public Class ClsWsfev1
                     .ImpTotConc = 0
                     .ImpOpEx = 0
                     .ImpIVA = 0
-                    .ImpNeto = .ImpTotal - .ImpTrib
+                    .ImpNeto = Redondear(.ImpTotal - .ImpTrib)
                 Else
                     .ImpNeto = Redondear(ImporteTotalGravado()) * _InvertirTotales
                     .ImpTotConc = Redondear(ImporteTotalNOGravado()) * _InvertirTotales

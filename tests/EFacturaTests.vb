@@ -199,9 +199,9 @@ Public Class EFacturaTests
         If suntuario Then l.suntuario = 8
         Dim f = Datos.Factura(pv, ConsumidorFinal(), letra, "VENTA", l)
         If percepcion Then
-            ' A 3 % IIBB perception, collected as an agent.
-            Dim p As New factura_impuesto With {.importe = 3, .Impuesto = New impuesto With {.nombre = "IIBB SANTA FE"}}
-            p.setAdicional("PORCENTAJE", "3")
+            ' A 6 % IIBB perception, collected as an agent.
+            Dim p As New factura_impuesto With {.importe = 7.26D, .Impuesto = New impuesto With {.nombre = "IIBB SANTA FE"}}
+            p.setAdicional("PORCENTAJE", "6")
             f.lst_FacturaImpuesto.Add(p)
             Datos.Ejecutar("INSERT INTO parametro (nombre, valor, descripcion) VALUES ('ES AGENTE DE PERCEPCION', 'SI', '') ON DUPLICATE KEY UPDATE valor = 'SI'")
         End If
@@ -211,9 +211,9 @@ Public Class EFacturaTests
             Datos.Ejecutar("UPDATE parametro SET valor = 'NO' WHERE nombre = 'ES AGENTE DE PERCEPCION'")
         End Try
         Dim det = JsonConvert.DeserializeObject(Of wsfev1.FECAERequest)(Datos.Guardada(f.id).fe_request).FeDetReq(0)
-        Assert.Equal({If(suntuario, "4 8 0", ""), If(percepcion, "7 3 3", "")}.Where(Function(t) t <> ""), det.Tributos.Select(Function(t) $"{t.Id} {t.Importe:0.##} {t.Alic:0.##}"))
-        ' Class C carries no IVA: its net is the total less the tributos.
-        Dim total = 121.0 + If(suntuario, 8, 0) + If(percepcion, 3, 0)
+        Assert.Equal({If(suntuario, "4 8 0", ""), If(percepcion, "7 7.26 6", "")}.Where(Function(t) t <> ""), det.Tributos.Select(Function(t) $"{t.Id} {t.Importe:0.##} {t.Alic:0.##}"))
+        ' Class C carries no IVA: its net is the total less the tributos, to the cent.
+        Dim total = 121.0 + If(suntuario, 8, 0) + If(percepcion, 7.26, 0)
         Assert.Equal(If(letra = "C", {121.0, 0.0, total}, {100.0, 21.0, total}), {det.ImpNeto, det.ImpIVA, det.ImpTotal})
     End Sub
 
