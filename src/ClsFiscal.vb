@@ -1136,7 +1136,8 @@ Public Class ClsFiscal
                         End If
                     Next
                 End If
-                neto += _Factura.v_TotalSuntuarioNeto
+                ' The suntuario adds to the net by its size; a credit note's is stored negative.
+                neto += Math.Abs(_Factura.v_TotalSuntuarioNeto)
                 ' Equality is also rejected. A net of 100.00 with discounts of 100.00 throws,
                 ' and so do discounts above the net.
                 If Math.Round(totalDtoNeto, 2) >= Math.Round(neto, 2) Then

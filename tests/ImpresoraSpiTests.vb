@@ -214,7 +214,7 @@ Public Class ImpresoraSpiTests
     End Sub
 
     <Fact>
-    Public Sub PuedeImprimir_RechazaDescuentoIgualAlNeto_YMasDeSeisPagos()
+    Public Sub PuedeImprimir_DescuentoContraElNeto_YMasDeSeisPagos()
         Dim pv = Datos.PtoVta(26, "FC", "HASAR", "1", "9600")
         Dim cf = Conectado(pv)
         Dim cli = Datos.Cliente("CONSUMIDOR FINAL", "0")
@@ -223,6 +223,12 @@ Public Class ImpresoraSpiTests
         Dim ult = cf.getUltimoNroFactura(f)
         Dim ex = Assert.Throws(Of Exception)(Function() cf.FacturaFiscal(f))
         Assert.StartsWith("La impresora fiscal no admite descuentos", ex.Message)
+        ' A credit note's suntuario (stored negative) adds to its net: 100 + 9 against a discount of 96.
+        Dim sunt = Datos.Linea("LICOR", -130, 1, 21)
+        sunt.suntuario = 9
+        Dim nc = Datos.Factura(pv, cli, "B", "NOTA DE CREDITO", sunt, Datos.Linea("DESCUENTO", 116.16D, 1, 21))
+        nc.conciliado = True
+        cf.NotaCreditoFiscal(nc, "B", "0026-00000001")
 
         f = Datos.Factura(pv, cli, "B", "VENTA", Datos.Linea("HELADERA", 700, 1, 21))
         f.conciliado = True
