@@ -34,10 +34,9 @@ Public Class ClsFiscal
     End Property
 
     ''' <summary>
-    ''' Factura, then recibo, then remito: the first one that is not Nothing wins. This class never
-    ''' sets those fields back to Nothing, so once an invoice has been loaded, later receipts and
-    ''' remitos still read its point of sale. Entidad, lstPago, UsuarioNombre and Observaciones
-    ''' follow the same order.
+    ''' Factura, then recibo, then remito: the first one that is not Nothing wins. ReciboFiscal,
+    ''' ReciboOficial and RemitoFiscal set the other two back to Nothing, so each reads its own
+    ''' point of sale. Entidad, lstPago, UsuarioNombre and Observaciones follow the same order.
     ''' </summary>
     Private ReadOnly Property ptovta As modEntities.pto_vta
         Get
@@ -85,13 +84,13 @@ Public Class ClsFiscal
 
     ''' <summary>
     ''' A TIPO_FACTURA starting with "E" means electronic invoicing, so the web-service flag is
-    ''' returned instead of the printer state. Any exception is rethrown as the missing-library
-    ''' message, including the one from Substring on an empty TIPO_FACTURA.
+    ''' returned instead of the printer state; an empty TIPO_FACTURA is a printer. Any exception is
+    ''' rethrown as the missing-library message.
     ''' </summary>
     Default ReadOnly Property inicializada(PtoVtaFiscal As modEntities.fiscal) As Boolean
         Get
             Try
-                If PtoVtaFiscal.Pto_vta.getAdicional("TIPO_FACTURA").Substring(0, 1) = "E" Then
+                If PtoVtaFiscal.Pto_vta.getAdicional("TIPO_FACTURA").StartsWith("E") Then
                     Return FeInicializada
                 Else
                     Return oFiscal.LIF_FISCALIZADA
@@ -705,11 +704,15 @@ Public Class ClsFiscal
     End Function
 
     Public Sub ReciboFiscal(Re As modEntities.recibo)
+        _Factura = Nothing
+        _Remito = Nothing
         _Recibo = Re
         ImprimirComprobante("RC", "", Re.nro_recibo)
     End Sub
 
     Public Sub ReciboOficial(Re As modEntities.recibo)
+        _Factura = Nothing
+        _Remito = Nothing
         _Recibo = Re
         ImprimirComprobante("RCX", "", Re.nro_recibo)
     End Sub
@@ -718,6 +721,8 @@ Public Class ClsFiscal
     ''' The remito number is sent as invoice reference, receipt number and remito number at once.
     ''' </summary>
     Public Function RemitoFiscal(R As modEntities.remito) As String
+        _Factura = Nothing
+        _Recibo = Nothing
         _Remito = R
         ImprimirComprobante("RM", R.num_remito, R.num_remito, R.num_remito)
         Return oFiscal.NIF_ULT_REMITO
@@ -948,7 +953,7 @@ Public Class ClsFiscal
             Select(Function(p) New With {
                        .descripcion = If(p.Forma_pago.tipo.ToUpper.Contains("TARJETA"), p.PagoTarjeta.v_TarjetaNombre & " C:" & p.PagoTarjeta.cupon, p.NombreFormaPago),
                        .importe = Math.Round(Moneda.CotizarDePeso(p.v_total), 2),
-                       .vuelto = Math.Round(Moneda.CotizarDePeso(CDec(p.vuelto), 2)),
+                       .vuelto = p.vuelto,
                        .forma_pago_tipo = p.Forma_pago.tipo.ToUpper,
                        .cuotas = If(p.Forma_pago.tipo.ToUpper.Contains("CTA CTE"), p.PagoCtaCte.cuotas, ""),
                        .Forma_pago = p.Forma_pago}).
@@ -982,7 +987,7 @@ Public Class ClsFiscal
             Dim cSeparador As String = " | "
             Dim lstFormaPago As New List(Of String)
 
-            For Each o In Me.lstFormaPagoInfoCuotas
+            For Each o In Me.lstFormaPagoInfoCuotas(Moneda)
                 If Moneda IsNot Nothing Then
                     lstFormaPago.Add(o.descripcion & " " & Moneda.v_Base_o_Moneda.simbolo & String.Format("{0:N2}", o.total) & IIf(
                                  Not String.IsNullOrWhiteSpace(o.pago_cuotas), " Cuotas: " & o.pago_cuotas, ""))
@@ -1065,6 +1070,7 @@ Public Class ClsFiscal
 
         If Me.ptovta.Adicional.getAdicional("CABECERA_DETALLE").Length > 0 Then
             If Not oFiscal.Cabecera_Modifica(1, Me.ptovta.Adicional.getAdicional("CABECERA_DETALLE"), "F", "F") Then
+                oFiscal.Cancela_Documento()
                 Throw New Exception("No se pudo agregar las observaciones.")
             End If
         End If
@@ -1089,7 +1095,7 @@ Public Class ClsFiscal
     ''' Compares the sum of gross amounts from unrounded unit nets with the sum from nets rounded to
     ''' cantDecimales. Example: net 10.12345 at 21% gives 12.2493745 against 10.1235 * 1.21 =
     ''' 12.249435. The difference rounds to 0.0001, so a 0.0001 discount line is printed. Each line
-    ''' adds its unit net once, without cantidad.
+    ''' counts its unit net cantidad times.
     ''' </summary>
     Private Sub AgregaRedondeo()
         Dim lstImpFiscal As New List(Of ImpFiscal)
@@ -1099,11 +1105,11 @@ Public Class ClsFiscal
         Dim diferencia As Decimal
 
         For Each l In Me.lstLineasFactura
-            lstImpFiscal.Add(New ImpFiscal With {.Importe = l.ImporteNeto, .Iva = l.iva})
+            lstImpFiscal.Add(New ImpFiscal With {.Importe = l.ImporteNeto, .Iva = l.iva, .Cantidad = l.cantidad})
         Next
 
-        importe = lstImpFiscal.Sum(Function(l) l.Bruto)
-        valor = lstImpFiscal.Sum(Function(l) l.BrutoRedond(Me.cantDecimales))
+        importe = lstImpFiscal.Sum(Function(l) l.Bruto * l.Cantidad)
+        valor = lstImpFiscal.Sum(Function(l) l.BrutoRedond(Me.cantDecimales) * l.Cantidad)
         stolerancia = parametro.GetValor("TOLERANCIA AJUSTE CONTABLE", "0.02", "Margen de tolerancia aceptada como diferencia en un asiento contable. Se registrará una ajuste por el valor.", ClsEnumerados.Acceso.Administrador, "SISTEMA")
         diferencia = Math.Round(Math.Abs(importe - valor), Me.cantDecimales)
 
@@ -1389,6 +1395,7 @@ Public Class ClsFiscal
     Public Class ImpFiscal
         Public Property Importe As Decimal
         Public Property Iva As Decimal
+        Public Property Cantidad As Decimal
 
         Public ReadOnly Property Bruto As Decimal
             Get

@@ -38,6 +38,7 @@ Public Class ClsFiscal
     Public Class ImpFiscal
         Public Property Importe As Decimal
         Public Property Iva As Decimal
+        Public Property Cantidad As Decimal
 
         ReadOnly Property Bruto As Decimal
             Get
@@ -77,9 +78,8 @@ Public Class ClsFiscal
     End Property
 
     ''' <summary>
-    ''' Resolution order is factura, then recibo, then remito. Nothing in this class clears
-    ''' these fields, so an instance that has handled a factura keeps resolving to it after
-    ''' ReciboFiscal or RemitoFiscal.
+    ''' Resolution order is factura, then recibo, then remito. ReciboFiscal, ReciboOficial and
+    ''' RemitoFiscal clear the other two, so each resolves to the document it prints.
     ''' </summary>
     Private ReadOnly Property ptovta As pto_vta
         Get
@@ -756,18 +756,24 @@ Public Class ClsFiscal
     End Function
 
     Public Sub ReciboFiscal(ByVal Re As recibo)
+        _Factura = Nothing
+        _Remito = Nothing
         _Recibo = Re
         Dim Comprobante As String = "RC"
         ImprimirComprobante(Comprobante, "", Re.nro_recibo)
     End Sub
 
     Public Sub ReciboOficial(ByVal Re As recibo)
+        _Factura = Nothing
+        _Remito = Nothing
         _Recibo = Re
         Dim Comprobante As String = "RCX"
         ImprimirComprobante(Comprobante, "", Re.nro_recibo)
     End Sub
 
     Public Function RemitoFiscal(ByVal R As remito) As String
+        _Factura = Nothing
+        _Recibo = Nothing
         _Remito = R
         Dim Comprobante As String = "RM"
         ImprimirComprobante(Comprobante, R.num_remito, R.num_remito, R.num_remito)
@@ -1073,7 +1079,7 @@ Public Class ClsFiscal
                               )
                     Select descripcion = If(p.Forma_pago.tipo.ToUpper.Contains("TARJETA"), p.PagoTarjeta.v_TarjetaNombre & " C:" & p.PagoTarjeta.cupon, p.NombreFormaPago),
                            importe = Math.Round(Moneda.CotizarDePeso(p.v_total), 2),
-                           vuelto = Math.Round(Moneda.CotizarDePeso(p.vuelto, 2)),
+                           p.vuelto,
                            forma_pago_tipo = p.Forma_pago.tipo.ToUpper(),
                            cuotas = If(p.Forma_pago.tipo.ToUpper.Contains("CTA CTE"), p.PagoCtaCte.cuotas, ""),
                            p.Forma_pago
@@ -1185,6 +1191,7 @@ Public Class ClsFiscal
         Else
             'Agrego Observaciones Cabecera1
             If Not ptovta.Adicional.getAdicional("CABECERA_DETALLE").Length = 0 AndAlso Not oFiscal.Cabecera_Modifica(1, ptovta.Adicional.getAdicional("CABECERA_DETALLE"), "F", "F") Then
+                oFiscal.Cancela_Documento()
                 Throw New Exception("No se pudo agregar las observaciones.")
             End If
         End If
@@ -1210,6 +1217,7 @@ Public Class ClsFiscal
             Dim ilf As New ImpFiscal
             ilf.Importe = fl.ImporteNeto
             ilf.Iva = fl.iva
+            ilf.Cantidad = fl.cantidad
             ListadoConIva.Add(ilf)
         Next
 
@@ -1217,11 +1225,12 @@ Public Class ClsFiscal
         '1) el Total de las líneas de la factura sin redondear el neto.
         '2) el Total de las líneas de la factura redondeando el neto.
 
-        Dim nSumaBrutoTotFac As Decimal = Aggregate l In ListadoConIva Into Sum(l.Bruto)  '1)
-        ' BrutoRedond rounds each net before adding VAT. Example with 2 decimals: two lines
-        ' with net 10.004 at 21% give a raw gross of 24.20968 but a rounded gross of 24.20.
+        Dim nSumaBrutoTotFac As Decimal = Aggregate l In ListadoConIva Into Sum(l.Bruto * l.Cantidad)  '1)
+        ' BrutoRedond rounds each unit net before adding VAT, and both sums count each line's
+        ' quantity. Example with 2 decimals: two units with net 10.004 at 21% give a raw gross
+        ' of 24.20968 but a rounded gross of 24.20.
         ' The difference rounds to 0.01 and is added as a recharge.
-        Dim nSumaImporteTotFac = Aggregate l In ListadoConIva Into Sum(l.BrutoRedond(cantDecimales)) '2)
+        Dim nSumaImporteTotFac = Aggregate l In ListadoConIva Into Sum(l.BrutoRedond(cantDecimales) * l.Cantidad) '2)
         Dim cToleranciaAju As String = parametro.GetValor("TOLERANCIA AJUSTE CONTABLE", "0.02", "Margen de tolerancia aceptada como diferencia en un asiento contable. Se registrará una ajuste por el valor.", ClsEnumerados.Acceso.Escritura, "SISTEMA")
         Dim nAjuste As Decimal = Math.Round(Math.Abs(nSumaBrutoTotFac - nSumaImporteTotFac), cantDecimales)
 

@@ -31,6 +31,9 @@ Public Class ClsFiscalEPSONTICKET
         End Get
     End Property
 
+    ''' <summary>The adjustment AgregaRedondeo printed ("R" positive, "D" negative), which CompararTotalesParaRedondeo counts.</summary>
+    Private AjusteRedondeo As Decimal
+
     Dim _Respuestas As List(Of Object)
     Property Respuestas As List(Of Object)
         Get
@@ -83,11 +86,11 @@ Public Class ClsFiscalEPSONTICKET
 
 
     ''' <summary>
-    ''' Appends AnswerField_3 to AnswerField_19 in order, so Respuestas(n) holds AnswerField_(n+3).
-    ''' Nothing in this class clears the list, so the indexes point to the current answer only on
-    ''' the first load for an instance.
+    ''' Clears the list and appends AnswerField_3 to AnswerField_19 in order, so Respuestas(n) holds
+    ''' AnswerField_(n+3) of the last answer.
     ''' </summary>
     Public Sub CargarListaRespuesta()
+        Respuestas.Clear()
         With EPSONTICKET
             Respuestas.Add(.AnswerField_3)
             Respuestas.Add(.AnswerField_4)
@@ -255,6 +258,9 @@ Public Class ClsFiscalEPSONTICKET
                             For Each L In clsFis.lstLineasFactura
                                 ImprimirItem(L)
                             Next
+                            For Each L In clsFis.lstLineasFactura
+                                ImprimirItemNegativo(L)
+                            Next
 
                             Dim impBonifGral As Decimal = tipsd.lst_FacturaLinea.FindAll(Function(x) x.vEsLineaPromocion AndAlso x.bonificacion > 0).Sum(Function(x) x.bonificacion)
                             If impBonifGral > 0 Then
@@ -326,10 +332,10 @@ Public Class ClsFiscalEPSONTICKET
                             '=========================================
                             Dim imp_Bonif_Sin_Iva As Decimal = (tipsd.v_TotalImpuestosCredito - tipsd.v_TotalImpuestosDebito) + tipsd.v_TotalImpuestosOtro
 
-                            ' Converts the amount to net of a 21% VAT for "A" documents, so 121
-                            ' becomes 100. Lines at other rates are also divided by 1.21.
+                            ' Converts the amount to net for "A" documents, in the proportion of the
+                            ' lines' VAT, so 121 on lines all at 21% becomes 100.
                             If tipsd.tipo = "A" Then
-                                imp_Bonif_Sin_Iva = imp_Bonif_Sin_Iva / 1.21
+                                imp_Bonif_Sin_Iva = imp_Bonif_Sin_Iva * tipsd.lst_FacturaLinea.Sum(Function(x) x.vSubtotalSinIva) / tipsd.lst_FacturaLinea.Sum(Function(x) x.v_Subtotal)
                             End If
 
                             If imp_Bonif_Sin_Iva > 0 Then
@@ -356,7 +362,7 @@ Public Class ClsFiscalEPSONTICKET
 
                             ' Whatever the printed payments do not cover is sent as a "CTA CTE"
                             ' payment. For example, a total of 1000 with 800 printed sends 200.
-                            Dim dblRed As Decimal = Math.Round((Fac.vTotalPagos - dblSUM), clsFis.cantDecimales)
+                            Dim dblRed As Decimal = Math.Round((tipsd.vTotalPagos - dblSUM), clsFis.cantDecimales)
                             If dblRed <> 0 Then
                                 .SendInvoicePayment("CTA CTE", ArmarStringImporte(dblRed, clsFis.cantDecimales), "T")
                             End If
@@ -456,7 +462,7 @@ Public Class ClsFiscalEPSONTICKET
             End If
             Dim imp = ArmarStringImporte(precio, clsFis.cantDecimales)
             With EPSONTICKET
-                Dim end1 As Boolean = .SendInvoicePayment(descr, imp, "D")
+                Dim end1 As Boolean = If(clsFis.getFactura.tipo = "T", .SendTicketPayment(descr, imp, "D"), .SendInvoicePayment(descr, imp, "D"))
                 If Not end1 Then
                     Throw New Exception(String.Format("Error al imprimir la línea {0} {1} ${2}.", cant, descr, imp))
                 End If
@@ -518,6 +524,7 @@ Public Class ClsFiscalEPSONTICKET
                                                      ClsEnumerados.Acceso.Administracion, "SISTEMA")
 
         Dim dblRedondeo As Decimal = Math.Round(Math.Abs(impT - impPago), clsFis.cantDecimales)
+        AjusteRedondeo = If(impT > impPago, dblRedondeo, -dblRedondeo)
 
         If dblRedondeo > 0 Then
             If IsNumeric(tol_ajuste_contable) AndAlso dblRedondeo <= CDbl(tol_ajuste_contable) Then
@@ -547,14 +554,15 @@ Public Class ClsFiscalEPSONTICKET
     End Sub
 
     ''' <summary>
-    ''' Second rounding pass against the original invoice total. Quantity, price and each product
+    ''' Second rounding pass against the original invoice total, counting the adjustment that
+    ''' AgregaRedondeo printed. Quantity, price and each product
     ''' are rounded AwayFromZero. v_PrecioBonificado is used even for type "A", where items are
     ''' printed with ImporteNeto.
     ''' </summary>
     Private Sub CompararTotalesParaRedondeo(ByVal Fc As factura)
         Dim _totFacturaOrig = Math.Round(Fc.vTotalPagos, clsFis.cantDecimales,
                                          MidpointRounding.AwayFromZero)
-        Dim _totImprimirRedondeado As Decimal = 0
+        Dim _totImprimirRedondeado As Decimal = AjusteRedondeo
 
         For Each Item In clsFis.lstLineasFactura
             _totImprimirRedondeado += Math.Round(Math.Round(Item.cantidad, clsFis.cantDecimalesCant,

@@ -24,6 +24,8 @@ Public Class ClsFiscalEPSONTICKET
     ''' Decimal.ToString output on it, so both must use the same culture.
     ''' </summary>
     Private separadoDecimal As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+    ''' <summary>The adjustment AgregaRedondeo printed ("R" positive, "D" negative), which CompararTotalesParaRedondeo counts.</summary>
+    Private AjusteRedondeo As Decimal
 
     Sub New(_PtoVent As pto_vta)
         PtoVenta = _PtoVent
@@ -245,6 +247,9 @@ Public Class ClsFiscalEPSONTICKET
                             For Each l In clsFis.lstLineasFactura
                                 ImprimirItem(l)
                             Next
+                            For Each l In clsFis.lstLineasFactura
+                                ImprimirItemNegativo(l)
+                            Next
 
                             Dim BonifIvaSinTasa As Decimal
                             ' Discounts on promotional lines are not sent per item. Their sum is
@@ -318,9 +323,9 @@ Public Class ClsFiscalEPSONTICKET
 
                             Dim ImpuestosTotal As Decimal
                             ImpuestosTotal = FacturaFiscal.v_TotalImpuestosCredito - FacturaFiscal.v_TotalImpuestosDebito + FacturaFiscal.v_TotalImpuestosOtro
-                            ' Type "A" strips 21% VAT so the amount matches the net item prices.
-                            ' For example, 121.00 becomes 100.00.
-                            If FacturaFiscal.tipo = "A" Then ImpuestosTotal = ImpuestosTotal / 1.21
+                            ' Type "A" strips the VAT in the proportion of the lines, as the printer
+                            ' adds it back. For example, 121.00 on lines all at 21% becomes 100.00.
+                            If FacturaFiscal.tipo = "A" Then ImpuestosTotal = ImpuestosTotal * FacturaFiscal.lst_FacturaLinea.Sum(Function(x) x.vSubtotalSinIva) / FacturaFiscal.lst_FacturaLinea.Sum(Function(x) x.v_Subtotal)
                             If ImpuestosTotal > 0 Then
                                 .SendInvoicePayment("Bonif.Gral", ArmarStringImporte(ImpuestosTotal, clsFis.cantDecimales), "D")
                             ElseIf ImpuestosTotal < 0 Then
@@ -419,7 +424,7 @@ Public Class ClsFiscalEPSONTICKET
 
     End Sub
     ''' <summary>
-    ''' Sends a negative line as a discount payment "D" on the invoice, using its absolute value.
+    ''' Sends a negative line as a discount payment "D" on the ticket or invoice, using its absolute value.
     ''' Lines with precio 0 and a nonzero bonificacion are skipped.
     ''' </summary>
     Private Sub ImprimirItemNegativo(L As Object)
@@ -436,7 +441,7 @@ Public Class ClsFiscalEPSONTICKET
             End If
             StrimporteUnit = ArmarStringImporte(Valor, clsFis.cantDecimales)
             With EPSONTICKET
-                If Not .SendInvoicePayment(DescripcionItem, StrimporteUnit, "D") Then
+                If Not If(clsFis.getFactura.tipo = "T", .SendTicketPayment(DescripcionItem, StrimporteUnit, "D"), .SendInvoicePayment(DescripcionItem, StrimporteUnit, "D")) Then
                     Throw New Exception(String.Format("Error al imprimir la línea {0} {1} ${2}.", StrCantidad, DescripcionItem, StrimporteUnit))
                 End If
             End With
@@ -491,6 +496,7 @@ Public Class ClsFiscalEPSONTICKET
         ' becomes 0 and no line is printed; 0.01 against a tolerance of 0.02 prints a 0.01
         ' adjustment.
         Dim Monto As Decimal = Math.Round(Math.Abs(total - totalSinRedondeo), clsFis.cantDecimales)
+        AjusteRedondeo = If(total > totalSinRedondeo, Monto, -Monto)
         If Monto > 0 Then
             If IsNumeric(tolerancia) AndAlso Monto <= tolerancia Then
                 'Si la Diferencia esta dentro de la Tolerancia (se toma el valor absoluto para que siempre se evalue como numero positivo)
@@ -518,13 +524,13 @@ Public Class ClsFiscalEPSONTICKET
     End Sub
     ''' <summary>
     ''' Rebuilds each line in the same steps as its printed values: quantity rounded to
-    ''' cantDecimalesCant, price to cantDecimales, then the product. The sum is checked against
-    ''' vTotalPagos with the same tolerance.
+    ''' cantDecimalesCant, price to cantDecimales, then the product. The sum, with the adjustment
+    ''' AgregaRedondeo printed, is checked against vTotalPagos with the same tolerance.
     ''' </summary>
     Private Sub CompararTotalesParaRedondeo(Fc As factura)
         ' AwayFromZero rounds 0.125 to 0.13, where the default banker's rounding would give 0.12.
         Dim total As Decimal = Math.Round(Fc.vTotalPagos, clsFis.cantDecimales, MidpointRounding.AwayFromZero)
-        Dim totalParcial As Decimal = 0
+        Dim totalParcial As Decimal = AjusteRedondeo
         For Each l In clsFis.lstLineasFactura
             'en esta line cuenta la multiplicacion
             totalParcial += Math.Round(Math.Round(l.cantidad, clsFis.cantDecimalesCant, MidpointRounding.AwayFromZero) * Math.Round(l.v_PrecioBonificado, clsFis.cantDecimales, MidpointRounding.AwayFromZero), clsFis.cantDecimales, MidpointRounding.AwayFromZero)

@@ -78,7 +78,9 @@ Public Class ClsWsAA
             blnVerboseMode = DEFAULT_VERBOSE
         End If
 
-        strPasswordSecureString.AppendChar(CChar(strPassword))
+        For Each caracter As Char In strPassword
+            strPasswordSecureString.AppendChar(caracter)
+        Next
         strPasswordSecureString.MakeReadOnly()
 
         Try

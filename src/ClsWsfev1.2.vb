@@ -168,7 +168,8 @@ Public Class ClsWsfev1
                 _factura.nro_factura = String.Concat(CerosAIzq(_factura.Pto_vta.nro, 4, "0", True), "-", CerosAIzq(nroComprobante, 8, "0", True))
 
                 ' For these voucher codes every amount sent from here on, including VAT, tributes
-                ' and totals, is multiplied by -1.
+                ' and totals, is multiplied by -1; any other code sends them as they are.
+                _InvertirTotales = 1
                 If {"3", "8", "203", "208", "13"}.Contains(.CbteTipo) Then
                     'NC E INVIERTO LOS TOTALESSSS !!!!
                     _InvertirTotales = -1
@@ -251,10 +252,9 @@ Public Class ClsWsfev1
                 End If
                 .Tributos = CargarArrayTributos()
                 If modEntities.cfg_Configuracion.Param_ES_AGENTE_DE_PERCEPCION AndAlso _factura.lst_FacturaImpuesto.Any Then
-                    ' This replaces the luxury-tax array instead of adding to it. ImpTrib still
-                    ' counts both the luxury tax and the invoice taxes, and validation rejects the
-                    ' request when Tributos does not add up to ImpTrib.
-                    .Tributos = CargarArrayImpuestosIIBB()
+                    ' This adds to the luxury-tax array: ImpTrib counts both the luxury tax and the
+                    ' invoice taxes, and validation rejects the request when Tributos does not add up to ImpTrib.
+                    .Tributos = If(.Tributos, {}).Concat(CargarArrayImpuestosIIBB()).ToArray()
                 End If
                 If modEntities.afip_tablas.TipoCbteEsFacturaCredito(ObjFeReq.CbteTipo) Then
                     .Opcionales = CargarArrayDatosOpcionales()
@@ -611,10 +611,8 @@ Public Class ClsWsfev1
 
             Dim PtoVta As Integer = _objFECAERequest.FeCabReq.PtoVta
 
-            ' The number saved is asked for again as the last authorized number for this point of
-            ' sale. The type code is recomputed from _factura, which by now may carry the "C"
-            ' prefix, with an empty associated code. It is not read from CbteDesde.
-            Dim NrodeCBTE As Integer = _wsFev1.FECompUltimoAutorizado(_objFeAuth, _factura.Pto_vta.nro, FeTablas.GetCodigoTipoComprobante(_factura, "")).CbteNro
+            ' The number saved is the one ARCA authorized for the detail that was sent.
+            Dim NrodeCBTE As Integer = _objFECAEResponse.FeDetResp(0).CbteDesde
 
             Dim tipoCbte As Integer = _objFECAERequest.FeCabReq.CbteTipo
             Dim fechaProceso As String = _objFECAEResponse.FeCabResp.FchProceso

@@ -740,9 +740,8 @@ Public Class ClsWsfev1
             Dim adicional_fe_cae_vto As String = _objFECAEResponse.FeDetResp(0).CAEFchVto
 
             Dim adicional_fe_pto_vta As Integer = _objFECAERequest.FeCabReq.PtoVta
-            ' The stored number comes from a fresh last-authorized query made after authorization,
-            ' not from the request.
-            Dim adicional_fe_nro_factura As Integer = _wsFev1.FECompUltimoAutorizado(_objFeAuth, _factura.Pto_vta.nro, FeTablas.GetCodigoTipoComprobante(_factura, "")).CbteNro
+            ' The stored number is the one ARCA authorized for the detail that was sent.
+            Dim adicional_fe_nro_factura As Integer = _objFECAEResponse.FeDetResp(0).CbteDesde
             Dim adicional_codigo_comprobante As Integer = _objFECAERequest.FeCabReq.CbteTipo
             Dim adicional_fe_fecha_proceso As String = _objFECAEResponse.FeCabResp.FchProceso
 

@@ -40,7 +40,7 @@ Public Class ClsWsmtxca
     Try
       ' Obtiene Ticket de Acceso
       Dim WSAA As New ClsWsAA()
-      WSAA.Inicializar(strUrlWsaaWsdl, "wsmtxca", strRutaCertSigner, "y", strProxy, strProxyUser, strProxyPassword, blnVerboseMode)
+      WSAA.Inicializar(strUrlWsaaWsdl, "wsmtxca", strRutaCertSigner, strPassword, strProxy, strProxyUser, strProxyPassword, blnVerboseMode)
 
       ' The CUIT is sent with its dashes removed.
       _objAuthType = New wsmtxcaServicio.AuthRequestType With {
@@ -303,7 +303,7 @@ Public Class ClsWsmtxca
       ' Lines are grouped by luxury-tax rate, and rate 0 is left out. Every group is reported
       ' under the same tax code.
       Dim agrupadoXsuntLst = (From d In _iFiscal.lstLineasFactura _
-                                 Group d By suntuario = d.suntuario Into impSuntuario = Sum(CInt(d.TotSuntuarioPeso)) Where (suntuario <> 0)).ToList
+                                 Group d By suntuario = d.suntuario Into impSuntuario = Sum(CDec(d.TotSuntuarioPeso)) Where (suntuario <> 0)).ToList
       ReDim tOtrosTributos_Array(agrupadoXsuntLst.Count)
 
       j1 = 0
@@ -367,7 +367,7 @@ Public Class ClsWsmtxca
     Dim ListaErrores() As wsmtxcaServicio.CodigoDescripcionType = Nothing
     Dim fechaRespuesta As New wsmtxcaServicio.CodigoDescripcionType
 
-    consultaRequest.numeroPuntoVenta = 4
+    consultaRequest.numeroPuntoVenta = ComprobanteCae.numeroPuntoVenta
     consultaRequest.codigoTipoComprobante = ComprobanteCae.codigoTipoComprobante
 
     wsService.consultarUltimoComprobanteAutorizado(

@@ -17,7 +17,7 @@ Public Class ClsWsmtxca
             Dim objWsaa As New ClsWsAA
             ' Gets the token and sign for the wsmtxca service. Every later call sends them through
             ' _objAuthType.
-            objWsaa.Inicializar(strUrlWsaaWsdl, "wsmtxca", strRutaCertSigner, "y", strProxy, strProxyUser, strProxyPassword, blnVerboseMode, rawArchCertByte)
+            objWsaa.Inicializar(strUrlWsaaWsdl, "wsmtxca", strRutaCertSigner, strPassword, strProxy, strProxyUser, strProxyPassword, blnVerboseMode, rawArchCertByte)
 
             _objAuthType = New wsmtxcaServicio.AuthRequestType()
             ' The CUIT has its dashes removed before CLng. A non-numeric value throws.

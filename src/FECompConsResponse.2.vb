@@ -4,10 +4,9 @@ Public Class FECompConsResponse
     Inherits wsfev1.FECompConsResponse
     Public ReadOnly Property v_CbteFch As String
         Get
-            ' ParseExact throws if CbteFch is not exactly yyyyMMdd. The escaped slashes keep a
-            ' literal '/', but CDate reparses the text under the current culture, so the day/month
-            ' order of the result follows that culture.
-            Dim fecha As Date = CDate(DateTime.ParseExact(Me.CbteFch, "yyyyMMdd", Nothing).ToString("dd\/MM\/yyyy"))
+            ' ParseExact throws if CbteFch is not exactly yyyyMMdd. CStr then writes the date in
+            ' the current culture's pattern.
+            Dim fecha As Date = DateTime.ParseExact(Me.CbteFch, "yyyyMMdd", Nothing)
             Return CStr(fecha)
         End Get
     End Property

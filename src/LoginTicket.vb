@@ -68,8 +68,8 @@ Public Class LoginTicket
     End Function
 
     ''' <summary>
-    ''' Callers hand over a one-character password (Chr(0) for none). A PKCS#12 without password
-    ''' does not open with it, so a failed open is retried without password.
+    ''' A PKCS#12 without password may not open with the password given (empty for none), so a
+    ''' failed open is retried without password.
     ''' </summary>
     Private Shared Function CargarCertificado(ruta As String, password As SecureString, bytes As Byte()) As X509Certificate2
         If bytes Is Nothing OrElse bytes.Length = 0 Then bytes = IO.File.ReadAllBytes(ruta)

@@ -52,7 +52,7 @@ Public Class ParametroFACTABRE
       Select Case F.Entidad.iva
          Case "RESPONSABLE INSCRIPTO"
             Var08IvaComprador = "I"
-            Var11TipoDocumento = "CUIT"
+            Var11TipoDocumento = "C"
             If FuncUtiles.CuitValido(F.Entidad.cuil) Then
                ' Dots and dashes are removed, e.g. 20-12345678-9 becomes 20123456789.
                Var12NroDocumento = F.Entidad.cuil.Replace(".", "")
@@ -62,7 +62,7 @@ Public Class ParametroFACTABRE
             End If
          Case "EXENTO"
             Var08IvaComprador = "E"
-            Var11TipoDocumento = "CUIT"
+            Var11TipoDocumento = "C"
             If FuncUtiles.CuitValido(F.Entidad.cuil) Then
                Var12NroDocumento = F.Entidad.cuil.Replace(".", "")
                Var12NroDocumento = Var12NroDocumento.Replace("-", "")
@@ -71,19 +71,19 @@ Public Class ParametroFACTABRE
             End If
          Case "MONOTRIBUTISTA"
             Var08IvaComprador = "M"
-            Var11TipoDocumento = "DNI"
+            Var11TipoDocumento = "D"
             ' Unlike the CUIT cases, the DNI is passed on without validation.
             Var12NroDocumento = F.Entidad.nro_documento
          ' Any other IVA text, including empty, falls to "F" with DNI.
          Case Else
             Var08IvaComprador = "F"
-            Var11TipoDocumento = "DNI"
+            Var11TipoDocumento = "D"
             Var12NroDocumento = F.Entidad.nro_documento
       End Select
       'se debe separar el nombre en 2 lineas
       'la primera linea de 40 caracteres y la segunda tambien de 40
       If F.Entidad.AyN.Trim.Length > 40 Then
-         Var09NombreComercial = F.Entidad.AyN.Trim.Substring(0, 39)
+         Var09NombreComercial = F.Entidad.AyN.Trim.Substring(0, 40)
          ' Names over 80 characters lose everything past the 80th.
          If F.Entidad.AyN.Trim.Length > 80 Then
             Var10NombreComercial = F.Entidad.AyN.Trim.Substring(40, 40)
@@ -99,16 +99,16 @@ Public Class ParametroFACTABRE
       Var13LineaBienDeUso = "N"
       'se debe separar el domicilio del cliente en 2 lineas de 40 caracteres acada una
       If F.Entidad.domicilio.Trim.Length > 40 Then
-         Var14Domicilio = F.Entidad.domicilio.Substring(0, 39)
+         Var14Domicilio = F.Entidad.domicilio.Substring(0, 40)
       Else
          ' An empty address is sent as "-".
          Var14Domicilio = IIf(F.Entidad.domicilio.Length = 0, "-", F.Entidad.domicilio)
       End If
       Var15Domicilio = F.Entidad.Localidad.nombre
       Var16Domicilio = F.Entidad.Localidad.Provincia.nombre
-      If F.tipo_factura = "NOTA DE CREDITO" Then
+      If F.tipo_factura = "NOTA DE CREDITO" AndAlso F.lst_FacturaLinea.Exists(Function(x) x.CredDeb.factura_linea_id > 0) Then
          ' The original invoice comes from the first line whose CredDeb points to an invoice
-         ' line, which is one with an id above 0.
+         ' line, which is one with an id above 0. Without one, Var17 is "-".
          Dim doc = F.lst_FacturaLinea.Find(Function(x) x.CredDeb.factura_linea_id > 0)
          Dim do2 = doc.CredDeb.Factura_linea.Factura
          Var17LineTexto = do2.v_PrefijoTipoNro

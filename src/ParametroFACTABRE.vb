@@ -187,7 +187,7 @@ Public Class ParametroFACTABRE
         Select Case F.Entidad.iva
             Case "RESPONSABLE INSCRIPTO"
                 Me.Var08IvaComprador = "I"
-                Me.Var11TipoDocumento = "CUIT"
+                Me.Var11TipoDocumento = "C"
                 ' The CUIT is checked before it is copied, so a bad one stops the load instead of
                 ' reaching the printer.
                 If FuncUtiles.CuitValido(F.Entidad.cuil) Then
@@ -201,7 +201,7 @@ Public Class ParametroFACTABRE
 
             Case "EXENTO"
                 Me.Var08IvaComprador = "E"
-                Me.Var11TipoDocumento = "CUIT"
+                Me.Var11TipoDocumento = "C"
                 If FuncUtiles.CuitValido(F.Entidad.cuil) Then
                     Me.Var12NroDocumento = F.Entidad.cuil.Replace(".", "")
                     Me.Var12NroDocumento = Me.Var12NroDocumento.Replace("-", "")
@@ -213,13 +213,13 @@ Public Class ParametroFACTABRE
             ' dashes.
             Case "MONOTRIBUTISTA"
                 Me.Var08IvaComprador = "M"
-                Me.Var11TipoDocumento = "DNI"
+                Me.Var11TipoDocumento = "D"
                 Me.Var12NroDocumento = F.Entidad.nro_documento
 
             ' Any status not matched above, including an empty one, is sent as "F" with a DNI.
             Case Else
                 Me.Var08IvaComprador = "F"
-                Me.Var11TipoDocumento = "DNI"
+                Me.Var11TipoDocumento = "D"
                 Me.Var12NroDocumento = F.Entidad.nro_documento
         End Select
 
@@ -255,9 +255,9 @@ Public Class ParametroFACTABRE
         Me.Var16Domicilio = F.Entidad.Localidad.Provincia.nombre
 
 
-        ' A credit note must carry at least one line whose CredDeb points to a factura_linea id
-        ' above zero. The first such line decides which invoice is taken as the original.
-        If F.tipo_factura = "NOTA DE CREDITO" Then
+        ' On a credit note, the first line whose CredDeb points to a factura_linea id above zero
+        ' decides which invoice is taken as the original. Without one, Var17 stays "-".
+        If F.tipo_factura = "NOTA DE CREDITO" AndAlso F.lst_FacturaLinea.Exists(Function(x) x.CredDeb.factura_linea_id > 0) Then
             Dim CredDeb = F.lst_FacturaLinea.Find(Function(x) x.CredDeb.factura_linea_id > 0).CredDeb
             Dim FacturaOriginal = CredDeb.Factura_linea.Factura
             ' Var17 ties the credit note to the invoice it cancels, through that invoice's number.

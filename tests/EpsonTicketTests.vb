@@ -36,7 +36,7 @@ Public Class EpsonTicketTests
     <Fact>
     Public Sub Ticket_DosItemsYUnPago()
         Dim pv = PtoVta(50)
-        Dim f = Ticket(pv, 6100, Datos.Linea("YERBA 1KG", 2500, 2, 21), Datos.Linea("AZUCAR 1KG", 1100, 1, 10.5D))
+        Dim f = Ticket(pv, 6000, Datos.Linea("YERBA 1KG", 2500, 2, 21), Datos.Linea("AZUCAR 1KG", 1100, 1, 10.5D), Datos.Linea("ENVASE DEVUELTO", -100, 1, 21))
         Dim ep As New ClsFiscalEPSONTICKET(pv)
         Assert.True(ep.ControlarSiTieneFiscal)
         ep.EPSONTICKET.OpenTicket() ' a sale left open on the printer
@@ -52,7 +52,8 @@ Public Class EpsonTicketTests
         Assert.Contains($"TIQUE  Nro {antes + 1:00000000}", texto)
         Assert.Contains("2 x 2500.00 YERBA 1KG (IVA 21%)", texto)
         Assert.Contains("1 x 1100.00 AZUCAR 1KG (IVA 10.5%)", texto)
-        Assert.Matches("TOTAL +6100.00\r?\nPago: EFECTIVO +6100.00", texto)
+        Assert.Contains("Descuento: ENVASE DEVUELTO", texto)
+        Assert.Matches("TOTAL +6000.00\r?\nPago: EFECTIVO +6000.00", texto)
         Assert.DoesNotContain("Vuelto", texto)
     End Sub
 
@@ -70,11 +71,17 @@ Public Class EpsonTicketTests
 
         Assert.Equal(antes + 1, ep.BuscarUltimoNroGenerado("A", "VENTA"))
         Assert.Contains($"FACTURA A  Nro {antes + 1:00000000}", texto)
-        Assert.Matches("Cliente: PEREZ JUAN\r?\nDocumento: CUIT 30712345671  IVA comprador: I", texto)
+        Assert.Matches("Cliente: PEREZ JUAN\r?\nDocumento: C 30712345671  IVA comprador: I", texto)
         Assert.Contains("2 x 100.00 TORNILLO (IVA 21%)", texto)
         Assert.Contains("1 x 100.00 HARINA (IVA 10.5%)", texto)
         Assert.Matches("TOTAL +352.50\r?\nPago: EFECTIVO +352.50", texto)
         Assert.DoesNotContain("Vuelto", texto)
+
+        ' A CREDITO tax goes as a general discount, sent net of the lines' own IVA (10.5 % here).
+        Dim fi = Datos.Factura(pv, f.Cliente, "A", "VENTA", Datos.Linea("HARINA", 110.5D, 1, 10.5D))
+        fi.lst_FacturaImpuesto.Add(New factura_impuesto With {.importe = 11.05D, .Impuesto = New impuesto With {.tipo = "CREDITO"}})
+        fi.lst_Pago.Add(Datos.Pago("EFECTIVO", "EFECTIVO", 110.5D))
+        Assert.Matches("Descuento: Bonif.Gral +-11.05", Impreso(Sub() ep.GenerarDocumentoFiscalCantidad(fi)))
     End Sub
 
     <Theory>
@@ -97,6 +104,12 @@ Public Class EpsonTicketTests
         ' Paid back in full: no current-account tender and no change.
         Assert.DoesNotContain("CTA CTE", texto)
         Assert.DoesNotContain("Vuelto", texto)
+
+        ' A credit note with no line linked to an invoice carries no associated voucher.
+        nc.lst_FacturaLinea(0).CredDeb = New factura_linea_cred_deb
+        Dim p As New ParametroFACTABRE
+        Assert.True(p.CargarDatosFactura(nc))
+        Assert.Equal("-", p.Var17LineTexto)
     End Sub
 
     <Fact>
@@ -142,6 +155,17 @@ Public Class EpsonTicketTests
     End Sub
 
     <Fact>
+    Public Sub Ticket_AjusteDeLasLineas_NoSeRepiteContraLosPagos()
+        Dim pv = PtoVta(60)
+        ' Each price loses 0.00004 at 4 decimals: the lines' 0.0001 is printed once, and the payment matches it.
+        Dim f = Ticket(pv, 6.00012D, Datos.Linea("CLAVO", 1.00004D, 1, 21), Datos.Linea("TARUGO", 2.00004D, 1, 21), Datos.Linea("GANCHO", 3.00004D, 1, 21))
+
+        Dim texto = Impreso(Sub() Call New ClsFiscalEPSONTICKET(pv).GenerarDocumentoFiscalCantidad(f))
+
+        Assert.Single(texto.Split({vbLf}, StringSplitOptions.None), Function(r) r.Contains("ajuste redondeo"))
+    End Sub
+
+    <Fact>
     Public Sub Ticket_DiferenciaMayorALaTolerancia_Falla()
         Dim pv = PtoVta(57)
         Dim f = Ticket(pv, 10.05D, Datos.Linea("PAN", 10, 1, 21))
@@ -163,10 +187,10 @@ Public Class EpsonTicketTests
     End Sub
 
     <Theory>
-    <InlineData("RESPONSABLE INSCRIPTO", "30-71234567-1", "I", "CUIT", "30712345671")>
-    <InlineData("EXENTO", "30-50001234-6", "E", "CUIT", "30500012346")>
-    <InlineData("MONOTRIBUTISTA", "25123456", "M", "DNI", "25123456")>
-    <InlineData("CONSUMIDOR FINAL", "25123456", "F", "DNI", "25123456")>
+    <InlineData("RESPONSABLE INSCRIPTO", "30-71234567-1", "I", "C", "30712345671")>
+    <InlineData("EXENTO", "30-50001234-6", "E", "C", "30500012346")>
+    <InlineData("MONOTRIBUTISTA", "25123456", "M", "D", "25123456")>
+    <InlineData("CONSUMIDOR FINAL", "25123456", "F", "D", "25123456")>
     Public Sub CargarDatosFactura_SegunIvaDelComprador(iva As String, documento As String, ivaComprador As String, tipoDocumento As String, nroDocumento As String)
         Dim f As New factura With {.tipo = "B", .tipo_factura = "VENTA", .Cliente = Datos.Cliente(iva, documento)}
         Dim p As New ParametroFACTABRE

@@ -114,6 +114,8 @@ Public Class ImpresoraSpiTests
                                    .cuota = cuota, .vencimiento = Date.Today.AddMonths(cuota), .importe = 1000})
         Next
         re.lst_Pago.Add(Datos.Pago("EFECTIVO", "EFECTIVO", 2000))
+        ' The same ClsFiscal printed an invoice A before: the receipt is still the receipt's own.
+        cf.FacturaFiscal(Datos.Factura(pv, Datos.Cliente("RESPONSABLE INSCRIPTO", "30-71234567-1", 1), "A", "VENTA", Datos.Linea("HELADERA", 242, 1, 21)))
         Dim ult = cf.oFiscal.NIF_ULT_DNF
 
         Dim texto = Impreso(Sub() cf.ReciboFiscal(re))
@@ -253,11 +255,11 @@ Public Class ImpresoraSpiTests
         Try
             Dim pv = Datos.PtoVta(27, "FC", "HASAR", "1", "9600")
             Dim cf = Conectado(pv)
-            ' Each net of 10.00 at 21% (8.2644...) prints as 8.26: the three lose 0.0162 with IVA.
+            ' Each net of 10.00 at 21% (8.2644...) prints as 8.26: the three units lose 0.0162 with IVA.
             Dim f = Datos.Factura(pv, Datos.Cliente("CONSUMIDOR FINAL", "0"), "B", "VENTA",
-                                  Datos.Linea("LAPIZ", 10, 1, 21), Datos.Linea("GOMA", 10, 1, 21), Datos.Linea("REGLA", 10, 1, 21))
+                                  Datos.Linea("LAPIZ", 10, 2, 21), Datos.Linea("GOMA", 10, 1, 21))
             Dim texto = Impreso(Sub() cf.FacturaFiscal(f))
-            Assert.Equal(3, Renglones(texto, "1 x 8.26 "))
+            Assert.Equal({1, 1}, {Renglones(texto, "2 x 8.26 "), Renglones(texto, "1 x 8.26 ")})
             Assert.Matches("Recargo: ajuste redondeo +0\.02", texto)
         Finally
             Guardar(anterior)
