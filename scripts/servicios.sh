@@ -32,6 +32,9 @@ openssl req -x509 -newkey rsa:2048 -nodes -days 30 -subj "/CN=modfiscal/serialNu
   -keyout "$MODFISCAL_CERT_DIR/cert.key" -out "$MODFISCAL_CERT_DIR/cert.crt" 2>/dev/null
 openssl pkcs12 -export -in "$MODFISCAL_CERT_DIR/cert.crt" -inkey "$MODFISCAL_CERT_DIR/cert.key" -passout pass: \
   -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1 -out "$MODFISCAL_CERT_DIR/cert.p12"
+# The same certificate kept under the password "clave-1" (WsmtxcaTests).
+openssl pkcs12 -export -in "$MODFISCAL_CERT_DIR/cert.crt" -inkey "$MODFISCAL_CERT_DIR/cert.key" -passout pass:clave-1 \
+  -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1 -out "$MODFISCAL_CERT_DIR/cert-clave.p12"
 
 mono stubs/arca/bin/Debug/net48/arca.exe 18080 > /tmp/arca-stub.log 2>&1 &
 ARCA=$!

@@ -4,7 +4,6 @@ Imports MySql.Data.MySqlClient
 Imports Newtonsoft.Json.Linq
 Imports System.Diagnostics
 Imports System.IO
-Imports System.Security.Cryptography.X509Certificates
 Imports System.Threading.Tasks
 
 ''' <summary>J6: vouchers with item detail authorized through WSMTXCA (ClsWsmtxca) by the ARCA stand-in.</summary>
@@ -12,9 +11,8 @@ Public Class WsmtxcaTests
 
     Private Shared Function Conectar() As ClsWsmtxca
         Dim ws As New ClsWsmtxca
-        ' The company's certificate kept under a password of several characters.
-        Dim ruta = Path.Combine(Path.GetTempPath, "modfiscal-cert-clave.p12")
-        File.WriteAllBytes(ruta, New X509Certificate2(Datos.RutaCertificado, "", X509KeyStorageFlags.Exportable).Export(X509ContentType.Pkcs12, "clave-1"))
+        ' The company's certificate kept under a password of several characters (made by tests/run.sh).
+        Dim ruta = Path.Combine(Path.GetDirectoryName(Datos.RutaCertificado), "cert-clave.p12")
         Assert.True(ws.Inicializar(Datos.UrlWsaa, "wsmtxca", ruta, "clave-1", "", "", "", "False"))
         Return ws
     End Function
