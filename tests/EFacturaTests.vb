@@ -4,7 +4,7 @@ Imports MySql.Data.MySqlClient
 Imports Newtonsoft.Json
 
 ''' <summary>
-''' The e-invoicing jobs (J1-J5, J7, J15) through ClsFiscal and ClsWsfev1, against MariaDB and the
+''' The e-invoicing jobs through ClsFiscal and ClsWsfev1, against MariaDB and the
 ''' ARCA stand-in. Each test has its own point of sale (1-19), so the numbers it expects are its own.
 ''' </summary>
 Public Class EFacturaTests

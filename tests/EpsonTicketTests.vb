@@ -1,7 +1,7 @@
 Imports modEntities
 
 ''' <summary>
-''' The Epson ticket printer (J14) and its invoice opening data (J16), on points of sale 50-69,
+''' The Epson ticket printer and its invoice opening data, on points of sale 50-69,
 ''' against the Epson stand-in: each document is read back from the text it appends to its journal.
 ''' </summary>
 Public Class EpsonTicketTests

@@ -6,7 +6,7 @@ Imports modFiscal
 Imports MySql.Data.MySqlClient
 
 ''' <summary>
-''' The SPI fiscal printer jobs (J8-J13) through ClsFiscal, against the SPI stand-in and MariaDB.
+''' The SPI fiscal printer jobs through ClsFiscal, against the SPI stand-in and MariaDB.
 ''' Points of sale 20-39. The printer's counters are shared in the process: read the last number first.
 ''' </summary>
 Public Class ImpresoraSpiTests

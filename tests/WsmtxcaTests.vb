@@ -6,7 +6,7 @@ Imports System.Diagnostics
 Imports System.IO
 Imports System.Threading.Tasks
 
-''' <summary>J6: vouchers with item detail authorized through WSMTXCA (ClsWsmtxca) by the ARCA stand-in.</summary>
+''' <summary>Vouchers with item detail authorized through WSMTXCA (ClsWsmtxca) by the ARCA stand-in.</summary>
 Public Class WsmtxcaTests
 
     Private Shared Function Conectar() As ClsWsmtxca
