@@ -50,7 +50,7 @@ Public Class ClsFiscalEPSONTICKET
     ''' current culture. If the culture changes after construction, the split in ArmarStringImporte
     ''' no longer finds the separator.
     ''' </summary>
-    Dim separadoDecimal As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+    Dim separadorDecimal As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
 
     Public Sub Cancela()
         EPSONTICKET.SysCommand("0705")
@@ -135,14 +135,12 @@ Public Class ClsFiscalEPSONTICKET
             InicializarFinalizar(True)
 
             With EPSONTICKET
-                ' The Boolean result goes through ToString and back to Boolean by implicit
-                ' conversion.
-                If .SetGetDateTime("G").ToString Then
+                If .SetGetDateTime("G") Then
                     CargarListaRespuesta()
 
-                    Dim fechafiscal = ClsMain.FechaHora.Year.ToString.Substring(2, 2) & FuncUtiles.CerosAIzq(ClsMain.FechaHora.Month.ToString, 2, "0", True) & FuncUtiles.CerosAIzq(ClsMain.FechaHora.Day.ToString, 2, "0", True)
+                    Dim fechaSistema = ClsMain.FechaHora.Year.ToString.Substring(2, 2) & FuncUtiles.CerosAIzq(ClsMain.FechaHora.Month.ToString, 2, "0", True) & FuncUtiles.CerosAIzq(ClsMain.FechaHora.Day.ToString, 2, "0", True)
 
-                    If fechafiscal <> CStr(Respuestas(0)) Then
+                    If fechaSistema <> CStr(Respuestas(0)) Then
                         Return False
                     End If
                     InicializarFinalizar(False)
@@ -225,35 +223,34 @@ Public Class ClsFiscalEPSONTICKET
 
     Public Sub GenerarDocumentoFiscalCantidad(ByVal Fac As factura)
 
-        Dim tasd As New ParametroFACTABRE
+        Dim ParametroFactAbre As New ParametroFACTABRE
 
-        Dim tipsd As New factura
-        tipsd = Fac.Clone()
+        Dim FacturaFiscal As factura = Fac.Clone()
 
-        clsFis.setFactura = tipsd
+        clsFis.setFactura = FacturaFiscal
 
 
         ' Credit notes are printed with negated prices, discounts, interest and payments. Only the
-        ' copy tipsd is changed here, not Fac.
-        If tipsd.tipo_factura = "NOTA DE CREDITO" Then
-            For Each fl As factura_linea In tipsd.lst_FacturaLinea
+        ' copy FacturaFiscal is changed here, not Fac.
+        If FacturaFiscal.tipo_factura = "NOTA DE CREDITO" Then
+            For Each fl As factura_linea In FacturaFiscal.lst_FacturaLinea
                 fl.precio *= -1
                 fl.bonificacion *= -1
                 fl.interes *= -1
             Next
-            For Each p As pago In tipsd.lst_Pago
+            For Each p As pago In FacturaFiscal.lst_Pago
                 p.importe *= -1
             Next
         End If
 
 
         Try
-            If tasd.CargarDatosFactura(tipsd) Then
+            If ParametroFactAbre.CargarDatosFactura(FacturaFiscal) Then
 
                 InicializarFinalizar(True)
                 With EPSONTICKET
 
-                    If tipsd.tipo = "T" Then
+                    If FacturaFiscal.tipo = "T" Then
                         If .OpenTicket() Then
                             For Each L In clsFis.lstLineasFactura
                                 ImprimirItem(L)
@@ -262,36 +259,36 @@ Public Class ClsFiscalEPSONTICKET
                                 ImprimirItemNegativo(L)
                             Next
 
-                            Dim impBonifGral As Decimal = tipsd.lst_FacturaLinea.FindAll(Function(x) x.vEsLineaPromocion AndAlso x.bonificacion > 0).Sum(Function(x) x.bonificacion)
-                            If impBonifGral > 0 Then
-                                .SendTicketPayment("Bonif.Gral", ArmarStringImporte(impBonifGral, clsFis.cantDecimales), "D")
-                            ElseIf impBonifGral < 0 Then
-                                .SendTicketPayment("Rec.Gral", ArmarStringImporte(impBonifGral * -1, clsFis.cantDecimales), "R")
+                            Dim BonifGeneral As Decimal = FacturaFiscal.lst_FacturaLinea.FindAll(Function(x) x.vEsLineaPromocion AndAlso x.bonificacion > 0).Sum(Function(x) x.bonificacion)
+                            If BonifGeneral > 0 Then
+                                .SendTicketPayment("Bonif.Gral", ArmarStringImporte(BonifGeneral, clsFis.cantDecimales), "D")
+                            ElseIf BonifGeneral < 0 Then
+                                .SendTicketPayment("Rec.Gral", ArmarStringImporte(BonifGeneral * -1, clsFis.cantDecimales), "R")
                             End If
 
 
                             ' Net tax difference, credit minus debit plus other, sent as a general
                             ' discount when positive and a surcharge when negative.
-                            Dim imp_Bonif_Sin_Iva As Decimal = (tipsd.v_TotalImpuestosCredito - tipsd.v_TotalImpuestosDebito) + tipsd.v_TotalImpuestosOtro
-                            If imp_Bonif_Sin_Iva > 0 Then
-                                .SendTicketPayment("Bonif.Gral", ArmarStringImporte(imp_Bonif_Sin_Iva, clsFis.cantDecimales), "D")
-                            ElseIf imp_Bonif_Sin_Iva < 0 Then
-                                .SendTicketPayment("Rec.Gral", ArmarStringImporte(imp_Bonif_Sin_Iva * -1, clsFis.cantDecimales), "R")
+                            Dim ImpuestosTotal As Decimal = (FacturaFiscal.v_TotalImpuestosCredito - FacturaFiscal.v_TotalImpuestosDebito) + FacturaFiscal.v_TotalImpuestosOtro
+                            If ImpuestosTotal > 0 Then
+                                .SendTicketPayment("Bonif.Gral", ArmarStringImporte(ImpuestosTotal, clsFis.cantDecimales), "D")
+                            ElseIf ImpuestosTotal < 0 Then
+                                .SendTicketPayment("Rec.Gral", ArmarStringImporte(ImpuestosTotal * -1, clsFis.cantDecimales), "R")
                             End If
 
                             ' Both adjustments go after items and discounts and before the
                             ' subtotal, so that the subtotal and the payments include them.
                             AgregaRedondeo()
-                            CompararTotalesParaRedondeo(tipsd)
+                            CompararTotalesParaRedondeo(FacturaFiscal)
 
                             .GetTicketSubtotal("P", "Subtotal")
 
                             CargarListaRespuesta()
 
                             ' Lines marked as change (vuelto) are not sent as payments.
-                            For Each pago As Object In clsFis.lstFormaPago
-                                If Not pago.vuelto Then
-                                    .SendTicketPayment(pago.descripcion, ArmarStringImporte(pago.total, clsFis.cantDecimales), "T")
+                            For Each formaPago As Object In clsFis.lstFormaPago
+                                If Not formaPago.vuelto Then
+                                    .SendTicketPayment(formaPago.descripcion, ArmarStringImporte(formaPago.total, clsFis.cantDecimales), "T")
                                 End If
                             Next
                             .CloseTicket()
@@ -302,13 +299,13 @@ Public Class ClsFiscalEPSONTICKET
                             ' The status fields are read before CloseInvoice, because that call
                             ' overwrites the printer's answer fields.
                             Dim mensaje = "Estado impresor:" & EPSONTICKET.AnswerField_3 & vbCrLf & "Estado fiscal" & EPSONTICKET.FiscalStatus
-                            .CloseInvoice(tasd.Var01TipoDeDocumentoFiscal, tasd.Var03LetraDocmuentoFiscal, "ERROR")
+                            .CloseInvoice(ParametroFactAbre.Var01TipoDeDocumentoFiscal, ParametroFactAbre.Var03LetraDocmuentoFiscal, "ERROR")
                             Throw New Exception(mensaje)
                         End If
                     Else
-                        If .OpenInvoice(tasd.Var01TipoDeDocumentoFiscal, tasd.Var02TipoSalidaImpresa, tasd.Var03LetraDocmuentoFiscal, tasd.Var04Copias, tasd.Var05TipoFormulario, tasd.Var06TamanoCaracteres,
-                              tasd.Var07IvaEmisor, tasd.Var08IvaComprador, tasd.Var09NombreComercial, tasd.Var10NombreComercial, tasd.Var11TipoDocumento, tasd.Var12NroDocumento, tasd.Var13LineaBienDeUso,
-                              tasd.Var14Domicilio, tasd.Var15Domicilio, tasd.Var16Domicilio, tasd.Var17LineTexto, tasd.Var18LineTexto, tasd.Var19FormatoAlmacenarDatos) Then
+                        If .OpenInvoice(ParametroFactAbre.Var01TipoDeDocumentoFiscal, ParametroFactAbre.Var02TipoSalidaImpresa, ParametroFactAbre.Var03LetraDocmuentoFiscal, ParametroFactAbre.Var04Copias, ParametroFactAbre.Var05TipoFormulario, ParametroFactAbre.Var06TamanoCaracteres,
+                              ParametroFactAbre.Var07IvaEmisor, ParametroFactAbre.Var08IvaComprador, ParametroFactAbre.Var09NombreComercial, ParametroFactAbre.Var10NombreComercial, ParametroFactAbre.Var11TipoDocumento, ParametroFactAbre.Var12NroDocumento, ParametroFactAbre.Var13LineaBienDeUso,
+                              ParametroFactAbre.Var14Domicilio, ParametroFactAbre.Var15Domicilio, ParametroFactAbre.Var16Domicilio, ParametroFactAbre.Var17LineTexto, ParametroFactAbre.Var18LineTexto, ParametroFactAbre.Var19FormatoAlmacenarDatos) Then
                             ' All positive lines are sent first, then the negative lines as
                             ' discounts. ImprimirItem skips lines whose v_PrecioBonificado is zero
                             ' or negative.
@@ -321,59 +318,59 @@ Public Class ClsFiscalEPSONTICKET
 
                             'Bonificaciones 
                             '=========================================
-                            Dim impBonif As Decimal = tipsd.lst_FacturaLinea.FindAll(Function(x) x.vEsLineaPromocion AndAlso x.bonificacion > 0).Sum(Function(x) CDec(IIf(tipsd.tipo = "A", x.v_BonificacionSinIva, x.bonificacion)))
-                            If impBonif > 0 Then
-                                .SendInvoicePayment("Bonif.Gral", ArmarStringImporte(impBonif, clsFis.cantDecimales), "D")
-                            ElseIf impBonif < 0 Then
-                                .SendInvoicePayment("Rec.Gral", ArmarStringImporte(impBonif * -1, clsFis.cantDecimales), "R")
+                            Dim BonifGeneral As Decimal = FacturaFiscal.lst_FacturaLinea.FindAll(Function(x) x.vEsLineaPromocion AndAlso x.bonificacion > 0).Sum(Function(x) CDec(IIf(FacturaFiscal.tipo = "A", x.v_BonificacionSinIva, x.bonificacion)))
+                            If BonifGeneral > 0 Then
+                                .SendInvoicePayment("Bonif.Gral", ArmarStringImporte(BonifGeneral, clsFis.cantDecimales), "D")
+                            ElseIf BonifGeneral < 0 Then
+                                .SendInvoicePayment("Rec.Gral", ArmarStringImporte(BonifGeneral * -1, clsFis.cantDecimales), "R")
                             End If
 
                             'Bonificaciones sin IVa
                             '=========================================
-                            Dim imp_Bonif_Sin_Iva As Decimal = (tipsd.v_TotalImpuestosCredito - tipsd.v_TotalImpuestosDebito) + tipsd.v_TotalImpuestosOtro
+                            Dim ImpuestosTotal As Decimal = (FacturaFiscal.v_TotalImpuestosCredito - FacturaFiscal.v_TotalImpuestosDebito) + FacturaFiscal.v_TotalImpuestosOtro
 
                             ' Converts the amount to net for "A" documents, in the proportion of the
                             ' lines' VAT, so 121 on lines all at 21% becomes 100.
-                            If tipsd.tipo = "A" Then
-                                imp_Bonif_Sin_Iva = imp_Bonif_Sin_Iva * tipsd.lst_FacturaLinea.Sum(Function(x) x.vSubtotalSinIva) / tipsd.lst_FacturaLinea.Sum(Function(x) x.v_Subtotal)
+                            If FacturaFiscal.tipo = "A" Then
+                                ImpuestosTotal = ImpuestosTotal * FacturaFiscal.lst_FacturaLinea.Sum(Function(x) x.vSubtotalSinIva) / FacturaFiscal.lst_FacturaLinea.Sum(Function(x) x.v_Subtotal)
                             End If
 
-                            If imp_Bonif_Sin_Iva > 0 Then
-                                .SendInvoicePayment("Bonif.Gral", ArmarStringImporte(imp_Bonif_Sin_Iva, clsFis.cantDecimales), "D")
-                            ElseIf imp_Bonif_Sin_Iva < 0 Then
-                                .SendInvoicePayment("Rec.Gral", ArmarStringImporte(imp_Bonif_Sin_Iva * -1, clsFis.cantDecimales), "R")
+                            If ImpuestosTotal > 0 Then
+                                .SendInvoicePayment("Bonif.Gral", ArmarStringImporte(ImpuestosTotal, clsFis.cantDecimales), "D")
+                            ElseIf ImpuestosTotal < 0 Then
+                                .SendInvoicePayment("Rec.Gral", ArmarStringImporte(ImpuestosTotal * -1, clsFis.cantDecimales), "R")
                             End If
 
                             AgregaRedondeo()
-                            CompararTotalesParaRedondeo(tipsd)
+                            CompararTotalesParaRedondeo(FacturaFiscal)
 
 
                             .GetInvoiceSubtotal("P", "Subtotal") 'Subtotal'
 
                             CargarListaRespuesta()
 
-                            Dim dblSUM As Decimal = 0
-                            For Each pago In clsFis.lstFormaPago
-                                If Not pago.vuelto Then
-                                    .SendInvoicePayment(pago.descripcion, ArmarStringImporte(pago.total, clsFis.cantDecimales), "T")
-                                    dblSUM += pago.total
+                            Dim importePagado As Decimal = 0
+                            For Each formaPago In clsFis.lstFormaPago
+                                If Not formaPago.vuelto Then
+                                    .SendInvoicePayment(formaPago.descripcion, ArmarStringImporte(formaPago.total, clsFis.cantDecimales), "T")
+                                    importePagado += formaPago.total
                                 End If
                             Next
 
                             ' Whatever the printed payments do not cover is sent as a "CTA CTE"
                             ' payment. For example, a total of 1000 with 800 printed sends 200.
-                            Dim dblRed As Decimal = Math.Round((tipsd.vTotalPagos - dblSUM), clsFis.cantDecimales)
-                            If dblRed <> 0 Then
-                                .SendInvoicePayment("CTA CTE", ArmarStringImporte(dblRed, clsFis.cantDecimales), "T")
+                            Dim importeCtaCte As Decimal = Math.Round((FacturaFiscal.vTotalPagos - importePagado), clsFis.cantDecimales)
+                            If importeCtaCte <> 0 Then
+                                .SendInvoicePayment("CTA CTE", ArmarStringImporte(importeCtaCte, clsFis.cantDecimales), "T")
                             End If
 
 
-                            .CloseInvoice(tasd.Var01TipoDeDocumentoFiscal, tasd.Var03LetraDocmuentoFiscal, "FINAL")
+                            .CloseInvoice(ParametroFactAbre.Var01TipoDeDocumentoFiscal, ParametroFactAbre.Var03LetraDocmuentoFiscal, "FINAL")
                             .CutPaper()
 
                         Else
                             Dim mensaje = "Estado impresor:" & EPSONTICKET.AnswerField_3 & vbCrLf & "Estado fiscal" & EPSONTICKET.FiscalStatus
-                            .CloseInvoice(tasd.Var01TipoDeDocumentoFiscal, tasd.Var03LetraDocmuentoFiscal, "ERROR")
+                            .CloseInvoice(ParametroFactAbre.Var01TipoDeDocumentoFiscal, ParametroFactAbre.Var03LetraDocmuentoFiscal, "ERROR")
                             Throw New Exception(mensaje)
                         End If
                     End If
@@ -386,11 +383,11 @@ Public Class ClsFiscalEPSONTICKET
             End If
         Catch ex As Exception
             ' Closes the open document so the printer is not left with a ticket or invoice
-            ' pending. tasd is created before the Try so its values exist here.
-            If tipsd.tipo = "T" Then
+            ' pending. ParametroFactAbre is created before the Try so its values exist here.
+            If FacturaFiscal.tipo = "T" Then
                 EPSONTICKET.CloseTicket()
             Else
-                EPSONTICKET.CloseInvoice(tasd.Var01TipoDeDocumentoFiscal, tasd.Var03LetraDocmuentoFiscal, "ERROR")
+                EPSONTICKET.CloseInvoice(ParametroFactAbre.Var01TipoDeDocumentoFiscal, ParametroFactAbre.Var03LetraDocmuentoFiscal, "ERROR")
             End If
             Throw New Exception(ex.Message)
         End Try
@@ -423,13 +420,13 @@ Public Class ClsFiscalEPSONTICKET
                 precio = L.ImporteNeto
             End If
 
-            Dim end1 As Boolean
+            Dim enviado As Boolean
             If clsFis.getFactura.tipo = "T" Then
                 Dim cant = ArmarStringImporte(L.cantidad, clsFis.cantDecimalesCant)
                 Dim imp = ArmarStringImporte(precio, clsFis.cantDecimales)
                 With EPSONTICKET
-                    end1 = .SendTicketItem(descr, cant, imp, iva, signo, 0, 0, Nothing)
-                    If Not end1 Then
+                    enviado = .SendTicketItem(descr, cant, imp, iva, signo, 0, 0, Nothing)
+                    If Not enviado Then
                         Throw New Exception(String.Format("Error al imprimir la línea {0} {1} ${2}.", cant, descr, imp))
                     End If
                 End With
@@ -438,8 +435,8 @@ Public Class ClsFiscalEPSONTICKET
                 Dim cant = ArmarStringImporte(L.cantidad, clsFis.cantDecimalesCant)
                 Dim imp = ArmarStringImporte(precio, clsFis.cantDecimales)
                 With EPSONTICKET
-                    end1 = .SendInvoiceItem(descr, cant, imp, iva, signo, 0, 0, Nothing, Nothing, Nothing, 0, 0)
-                    If Not end1 Then
+                    enviado = .SendInvoiceItem(descr, cant, imp, iva, signo, 0, 0, Nothing, Nothing, Nothing, 0, 0)
+                    If Not enviado Then
                         Throw New Exception(String.Format("Error al imprimir la línea {0} {1} ${2}.", cant, descr, imp))
                     End If
                 End With
@@ -462,8 +459,8 @@ Public Class ClsFiscalEPSONTICKET
             End If
             Dim imp = ArmarStringImporte(precio, clsFis.cantDecimales)
             With EPSONTICKET
-                Dim end1 As Boolean = If(clsFis.getFactura.tipo = "T", .SendTicketPayment(descr, imp, "D"), .SendInvoicePayment(descr, imp, "D"))
-                If Not end1 Then
+                Dim enviado As Boolean = If(clsFis.getFactura.tipo = "T", .SendTicketPayment(descr, imp, "D"), .SendInvoicePayment(descr, imp, "D"))
+                If Not enviado Then
                     Throw New Exception(String.Format("Error al imprimir la línea {0} {1} ${2}.", cant, descr, imp))
                 End If
             End With
@@ -476,29 +473,29 @@ Public Class ClsFiscalEPSONTICKET
     ''' dropped, so callers choose "D" or "R" to carry direction.
     ''' </summary>
     Private Function ArmarStringImporte(ByVal importe As Decimal, ByVal cantDecimales As Integer) As String
-        Dim importeString As String
+        Dim entero As String
         Dim decimalesString As String
         ' Math.Round on Decimal defaults to banker's rounding here, unlike the AwayFromZero
         ' rounding in CompararTotalesParaRedondeo.
         Dim importeAbs = Math.Round(Math.Abs(importe), cantDecimales)
 
 
-        importeString = Math.Truncate(importeAbs).ToString
+        entero = Math.Truncate(importeAbs).ToString
 
         decimalesString = (Math.Round(importeAbs, cantDecimales) - Math.Truncate(importeAbs)).ToString
 
         ' When the fraction is zero, "0" has no separator, IndexOf returns -1 and the whole "0" is
         ' kept, then padded to "00".
-        decimalesString = decimalesString.Substring(decimalesString.IndexOf(separadoDecimal) + 1)
+        decimalesString = decimalesString.Substring(decimalesString.IndexOf(separadorDecimal) + 1)
 
         If decimalesString.Length < cantDecimales Then
-            Dim cant = decimalesString.Length
-            For a = 1 To cantDecimales - cant
+            Dim largo = decimalesString.Length
+            For a = 1 To cantDecimales - largo
                 decimalesString &= "0"
             Next
         End If
 
-        Return importeString & decimalesString
+        Return entero & decimalesString
 
     End Function
 
@@ -510,41 +507,41 @@ Public Class ClsFiscalEPSONTICKET
     Private Sub AgregaRedondeo()
         Dim lstimporte As New List(Of ClsFiscal.ImpFiscal)
         For Each Item In clsFis.lstLineasFactura
-            Dim tt As New ClsFiscal.ImpFiscal
-            tt.Importe = IIf(clsFis.getFactura.tipo = "A", Item.ImporteNeto, Item.v_PrecioBonificado) * Item.cantidad
-            tt.Iva = Item.iva
-            lstimporte.Add(tt)
+            Dim fila As New ClsFiscal.ImpFiscal
+            fila.Importe = IIf(clsFis.getFactura.tipo = "A", Item.ImporteNeto, Item.v_PrecioBonificado) * Item.cantidad
+            fila.Iva = Item.iva
+            lstimporte.Add(fila)
         Next
 
-        Dim impT = lstimporte.Sum(Function(x) x.Importe)
-        Dim impPago = lstimporte.Sum(Function(x) x.ImporteRedond(clsFis.cantDecimales))
+        Dim total = lstimporte.Sum(Function(x) x.Importe)
+        Dim totalRedondeado = lstimporte.Sum(Function(x) x.ImporteRedond(clsFis.cantDecimales))
 
         Dim tol_ajuste_contable = parametro.GetValor("TOLERANCIA AJUSTE CONTABLE", "0.02",
                                                      "Margen de tolerancia aceptada como diferencia en un asiento contable. Se registrará una ajuste por el valor.",
                                                      ClsEnumerados.Acceso.Administracion, "SISTEMA")
 
-        Dim dblRedondeo As Decimal = Math.Round(Math.Abs(impT - impPago), clsFis.cantDecimales)
-        AjusteRedondeo = If(impT > impPago, dblRedondeo, -dblRedondeo)
+        Dim Monto As Decimal = Math.Round(Math.Abs(total - totalRedondeado), clsFis.cantDecimales)
+        AjusteRedondeo = If(total > totalRedondeado, Monto, -Monto)
 
-        If dblRedondeo > 0 Then
-            If IsNumeric(tol_ajuste_contable) AndAlso dblRedondeo <= CDbl(tol_ajuste_contable) Then
+        If Monto > 0 Then
+            If IsNumeric(tol_ajuste_contable) AndAlso Monto <= CDbl(tol_ajuste_contable) Then
 
                 If clsFis.getFactura.tipo = "T" Then
-                    Dim end1 As Boolean
+                    Dim enviado As Boolean
 
                     With EPSONTICKET
                         ' "R" (surcharge) when the unrounded total is larger, "D" (discount)
                         ' otherwise. For example, 10.005 against 10.00 prints 0.01 as "R" with 2
                         ' decimals.
-                        end1 = .SendTicketPayment("ajuste redondeo", ArmarStringImporte(dblRedondeo, clsFis.cantDecimales), IIf(impT > impPago, "R", "D"))
-                        If Not end1 Then Throw New Exception("Error al imprimir la línea de Ajuste por Redondeo.")
+                        enviado = .SendTicketPayment("ajuste redondeo", ArmarStringImporte(Monto, clsFis.cantDecimales), IIf(total > totalRedondeado, "R", "D"))
+                        If Not enviado Then Throw New Exception("Error al imprimir la línea de Ajuste por Redondeo.")
                     End With
 
                 Else
-                    Dim end1 As Boolean
+                    Dim enviado As Boolean
                     With EPSONTICKET
-                        end1 = .SendInvoicePayment("ajuste redondeo", ArmarStringImporte(dblRedondeo, clsFis.cantDecimales), IIf(impT > impPago, "R", "D"))
-                        If Not end1 Then Throw New Exception("Error al imprimir la línea de Ajuste por Redondeo.")
+                        enviado = .SendInvoicePayment("ajuste redondeo", ArmarStringImporte(Monto, clsFis.cantDecimales), IIf(total > totalRedondeado, "R", "D"))
+                        If Not enviado Then Throw New Exception("Error al imprimir la línea de Ajuste por Redondeo.")
                     End With
                 End If
             Else
@@ -560,12 +557,12 @@ Public Class ClsFiscalEPSONTICKET
     ''' printed with ImporteNeto.
     ''' </summary>
     Private Sub CompararTotalesParaRedondeo(ByVal Fc As factura)
-        Dim _totFacturaOrig = Math.Round(Fc.vTotalPagos, clsFis.cantDecimales,
+        Dim total = Math.Round(Fc.vTotalPagos, clsFis.cantDecimales,
                                          MidpointRounding.AwayFromZero)
-        Dim _totImprimirRedondeado As Decimal = AjusteRedondeo
+        Dim totalParcial As Decimal = AjusteRedondeo
 
         For Each Item In clsFis.lstLineasFactura
-            _totImprimirRedondeado += Math.Round(Math.Round(Item.cantidad, clsFis.cantDecimalesCant,
+            totalParcial += Math.Round(Math.Round(Item.cantidad, clsFis.cantDecimalesCant,
                                                  MidpointRounding.AwayFromZero) *
                                       Math.Round(Item.v_PrecioBonificado, clsFis.cantDecimales,
                                                  MidpointRounding.AwayFromZero), clsFis.cantDecimales,
@@ -579,22 +576,22 @@ Public Class ClsFiscalEPSONTICKET
 
         ' For example, a total of 100.00 against 99.99 summed from lines is 0.01, sent as "R"
         ' because the invoice total is larger.
-        Dim dblRedondeo As Decimal = Math.Round(Math.Abs(_totFacturaOrig - _totImprimirRedondeado), clsFis.cantDecimales)
+        Dim Monto As Decimal = Math.Round(Math.Abs(total - totalParcial), clsFis.cantDecimales)
 
-        If dblRedondeo > 0 Then
-            If IsNumeric(tol_ajuste_contable) AndAlso dblRedondeo <= CDbl(tol_ajuste_contable) Then
+        If Monto > 0 Then
+            If IsNumeric(tol_ajuste_contable) AndAlso Monto <= CDbl(tol_ajuste_contable) Then
 
                 If clsFis.getFactura.tipo = "T" Then
-                    Dim end1 As Boolean
+                    Dim enviado As Boolean
                     With EPSONTICKET
-                        end1 = .SendTicketPayment("ajuste redondeo", ArmarStringImporte(dblRedondeo, clsFis.cantDecimales), IIf(_totFacturaOrig > _totImprimirRedondeado, "R", "D"))
-                        If Not end1 Then Throw New Exception("Error al imprimir la línea de Ajuste por Redondeo.")
+                        enviado = .SendTicketPayment("ajuste redondeo", ArmarStringImporte(Monto, clsFis.cantDecimales), IIf(total > totalParcial, "R", "D"))
+                        If Not enviado Then Throw New Exception("Error al imprimir la línea de Ajuste por Redondeo.")
                     End With
                 Else
-                    Dim end1 As Boolean
+                    Dim enviado As Boolean
                     With EPSONTICKET
-                        end1 = .SendInvoicePayment("ajuste redondeo", ArmarStringImporte(dblRedondeo, clsFis.cantDecimales), IIf(_totFacturaOrig > _totImprimirRedondeado, "R", "D"))
-                        If Not end1 Then Throw New Exception("Error al imprimir la línea de Ajuste por Redondeo.")
+                        enviado = .SendInvoicePayment("ajuste redondeo", ArmarStringImporte(Monto, clsFis.cantDecimales), IIf(total > totalParcial, "R", "D"))
+                        If Not enviado Then Throw New Exception("Error al imprimir la línea de Ajuste por Redondeo.")
                     End With
                 End If
             Else

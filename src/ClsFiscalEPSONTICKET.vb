@@ -23,7 +23,7 @@ Public Class ClsFiscalEPSONTICKET
     ''' Taken from the current culture when the object is built. ArmarStringImporte splits
     ''' Decimal.ToString output on it, so both must use the same culture.
     ''' </summary>
-    Private separadoDecimal As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+    Private separadorDecimal As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
     ''' <summary>The adjustment AgregaRedondeo printed ("R" positive, "D" negative), which CompararTotalesParaRedondeo counts.</summary>
     Private AjusteRedondeo As Decimal
 
@@ -130,12 +130,12 @@ Public Class ClsFiscalEPSONTICKET
     Public Function HoraIgualAlSistema() As Boolean
         Try
             InicializarFinalizar(True)
-            If EPSONTICKET.SetGetDateTime("G").ToString Then
+            If EPSONTICKET.SetGetDateTime("G") Then
                 CargarListaRespuesta()
                 ' Builds the date as YYMMDD, two digits per part, to compare with the first answer
                 ' field. Only the date is compared, never the time.
-                Dim HoraIgualAlSist As String = ClsMain.FechaHora.Year.ToString.Substring(2, 2) & FuncUtiles.CerosAIzq(ClsMain.FechaHora.Month.ToString, 2, "0", True) & FuncUtiles.CerosAIzq(ClsMain.FechaHora.Day.ToString, 2, "0", True)
-                If HoraIgualAlSist <> CStr(Respuestas.Item(0)) Then
+                Dim fechaSistema As String = ClsMain.FechaHora.Year.ToString.Substring(2, 2) & FuncUtiles.CerosAIzq(ClsMain.FechaHora.Month.ToString, 2, "0", True) & FuncUtiles.CerosAIzq(ClsMain.FechaHora.Day.ToString, 2, "0", True)
+                If fechaSistema <> CStr(Respuestas.Item(0)) Then
                     Return False
                 End If
                 InicializarFinalizar(False)
@@ -214,11 +214,10 @@ Public Class ClsFiscalEPSONTICKET
         End Try
     End Function
     Public Sub GenerarDocumentoFiscalCantidad(Fac As factura)
-        Dim ParametrFactAbre As New ParametroFACTABRE
+        Dim ParametroFactAbre As New ParametroFACTABRE
 
         'imprime un item negativo por bonificacion ya que no las toma
-        Dim FacturaFiscal As New factura
-        FacturaFiscal = Fac.Clone
+        Dim FacturaFiscal As factura = Fac.Clone
         clsFis.setFactura = FacturaFiscal
 
         ' Credit notes have prices, discounts, interest and payments negated. The per-line
@@ -237,7 +236,7 @@ Public Class ClsFiscalEPSONTICKET
         Try
 
             'Si se cargaron los datos de la factura 
-            If ParametrFactAbre.CargarDatosFactura(FacturaFiscal) Then
+            If ParametroFactAbre.CargarDatosFactura(FacturaFiscal) Then
                 InicializarFinalizar(True)
                 With EPSONTICKET
                     'REEMPLAZO PARA TIQUETS
@@ -251,14 +250,14 @@ Public Class ClsFiscalEPSONTICKET
                                 ImprimirItemNegativo(l)
                             Next
 
-                            Dim BonifIvaSinTasa As Decimal
+                            Dim BonifGeneral As Decimal
                             ' Discounts on promotional lines are not sent per item. Their sum is
                             ' sent once as a general discount after all items.
-                            BonifIvaSinTasa = FacturaFiscal.lst_FacturaLinea.FindAll(Function(x) x.vEsLineaPromocion AndAlso x.bonificacion > 0).Sum(Function(x) x.bonificacion)
-                            If BonifIvaSinTasa > 0 Then
-                                .SendTicketPayment("Bonif.Gral", ArmarStringImporte(BonifIvaSinTasa, clsFis.cantDecimales), "D")
-                            ElseIf BonifIvaSinTasa < 0 Then
-                                .SendTicketPayment("Rec.Gral", ArmarStringImporte(BonifIvaSinTasa * -1, clsFis.cantDecimales), "R")
+                            BonifGeneral = FacturaFiscal.lst_FacturaLinea.FindAll(Function(x) x.vEsLineaPromocion AndAlso x.bonificacion > 0).Sum(Function(x) x.bonificacion)
+                            If BonifGeneral > 0 Then
+                                .SendTicketPayment("Bonif.Gral", ArmarStringImporte(BonifGeneral, clsFis.cantDecimales), "D")
+                            ElseIf BonifGeneral < 0 Then
+                                .SendTicketPayment("Rec.Gral", ArmarStringImporte(BonifGeneral * -1, clsFis.cantDecimales), "R")
                             End If
 
                             Dim ImpuestosTotal As Decimal
@@ -292,13 +291,13 @@ Public Class ClsFiscalEPSONTICKET
                             ' The message is built before closing, so it reports the printer and
                             ' fiscal state from the failed open.
                             Dim MensajeError As String = "Estado impresor:" & EPSONTICKET.AnswerField_3 & vbNewLine & "Estado fiscal" & EPSONTICKET.FiscalStatus
-                            .CloseInvoice(ParametrFactAbre.Var01TipoDeDocumentoFiscal, ParametrFactAbre.Var03LetraDocmuentoFiscal, "ERROR")
+                            .CloseInvoice(ParametroFactAbre.Var01TipoDeDocumentoFiscal, ParametroFactAbre.Var03LetraDocmuentoFiscal, "ERROR")
                             Throw New Exception(MensajeError)
                         End If
 
                     Else
 
-                        If .OpenInvoice(ParametrFactAbre.Var01TipoDeDocumentoFiscal, ParametrFactAbre.Var02TipoSalidaImpresa, ParametrFactAbre.Var03LetraDocmuentoFiscal, ParametrFactAbre.Var04Copias, ParametrFactAbre.Var05TipoFormulario, ParametrFactAbre.Var06TamanoCaracteres, ParametrFactAbre.Var07IvaEmisor, ParametrFactAbre.Var08IvaComprador, ParametrFactAbre.Var09NombreComercial, ParametrFactAbre.Var10NombreComercial, ParametrFactAbre.Var11TipoDocumento, ParametrFactAbre.Var12NroDocumento, ParametrFactAbre.Var13LineaBienDeUso, ParametrFactAbre.Var14Domicilio, ParametrFactAbre.Var15Domicilio, ParametrFactAbre.Var16Domicilio, ParametrFactAbre.Var17LineTexto, ParametrFactAbre.Var18LineTexto, ParametrFactAbre.Var19FormatoAlmacenarDatos) Then
+                        If .OpenInvoice(ParametroFactAbre.Var01TipoDeDocumentoFiscal, ParametroFactAbre.Var02TipoSalidaImpresa, ParametroFactAbre.Var03LetraDocmuentoFiscal, ParametroFactAbre.Var04Copias, ParametroFactAbre.Var05TipoFormulario, ParametroFactAbre.Var06TamanoCaracteres, ParametroFactAbre.Var07IvaEmisor, ParametroFactAbre.Var08IvaComprador, ParametroFactAbre.Var09NombreComercial, ParametroFactAbre.Var10NombreComercial, ParametroFactAbre.Var11TipoDocumento, ParametroFactAbre.Var12NroDocumento, ParametroFactAbre.Var13LineaBienDeUso, ParametroFactAbre.Var14Domicilio, ParametroFactAbre.Var15Domicilio, ParametroFactAbre.Var16Domicilio, ParametroFactAbre.Var17LineTexto, ParametroFactAbre.Var18LineTexto, ParametroFactAbre.Var19FormatoAlmacenarDatos) Then
 
                             ' ImprimirItem prints only lines with a positive v_PrecioBonificado,
                             ' and ImprimirItemNegativo only negative ones. Each line goes through
@@ -311,14 +310,14 @@ Public Class ClsFiscalEPSONTICKET
                                 ImprimirItemNegativo(l)
                             Next
 
-                            Dim BonifIvaSinTasa As Decimal
+                            Dim BonifGeneral As Decimal
                             ' Type "A" items are printed at net price, so their promotional
                             ' discounts are taken without VAT as well.
-                            BonifIvaSinTasa = FacturaFiscal.lst_FacturaLinea.FindAll(Function(x) x.vEsLineaPromocion AndAlso x.bonificacion > 0).Sum(Function(x) CDec(IIf(FacturaFiscal.tipo = "A", x.v_BonificacionSinIva, x.bonificacion)))
-                            If BonifIvaSinTasa > 0 Then
-                                .SendInvoicePayment("Bonif.Gral", ArmarStringImporte(BonifIvaSinTasa, clsFis.cantDecimales), "D")
-                            ElseIf BonifIvaSinTasa < 0 Then
-                                .SendInvoicePayment("Rec.Gral", ArmarStringImporte(BonifIvaSinTasa * -1, clsFis.cantDecimales), "R")
+                            BonifGeneral = FacturaFiscal.lst_FacturaLinea.FindAll(Function(x) x.vEsLineaPromocion AndAlso x.bonificacion > 0).Sum(Function(x) CDec(IIf(FacturaFiscal.tipo = "A", x.v_BonificacionSinIva, x.bonificacion)))
+                            If BonifGeneral > 0 Then
+                                .SendInvoicePayment("Bonif.Gral", ArmarStringImporte(BonifGeneral, clsFis.cantDecimales), "D")
+                            ElseIf BonifGeneral < 0 Then
+                                .SendInvoicePayment("Rec.Gral", ArmarStringImporte(BonifGeneral * -1, clsFis.cantDecimales), "R")
                             End If
 
                             Dim ImpuestosTotal As Decimal
@@ -349,11 +348,11 @@ Public Class ClsFiscalEPSONTICKET
                             ' 400.
                             Dim importeCtaCte As Decimal = Math.Round(FacturaFiscal.vTotalPagos - importePagado, clsFis.cantDecimales)
                             If importeCtaCte <> 0 Then .SendInvoicePayment("CTA CTE", ArmarStringImporte(importeCtaCte, clsFis.cantDecimales), "T")
-                            .CloseInvoice(ParametrFactAbre.Var01TipoDeDocumentoFiscal, ParametrFactAbre.Var03LetraDocmuentoFiscal, "FINAL")
+                            .CloseInvoice(ParametroFactAbre.Var01TipoDeDocumentoFiscal, ParametroFactAbre.Var03LetraDocmuentoFiscal, "FINAL")
                             .CutPaper()
                         Else
                             Dim MensajeError As String = "Estado impresor:" & EPSONTICKET.AnswerField_3 & vbNewLine & "Estado fiscal" & EPSONTICKET.FiscalStatus
-                            .CloseInvoice(ParametrFactAbre.Var01TipoDeDocumentoFiscal, ParametrFactAbre.Var03LetraDocmuentoFiscal, "ERROR")
+                            .CloseInvoice(ParametroFactAbre.Var01TipoDeDocumentoFiscal, ParametroFactAbre.Var03LetraDocmuentoFiscal, "ERROR")
                             Throw New Exception(MensajeError)
                         End If
                     End If
@@ -368,7 +367,7 @@ Public Class ClsFiscalEPSONTICKET
             If FacturaFiscal.tipo = "T" Then
                 EPSONTICKET.CloseTicket()
             Else
-                EPSONTICKET.CloseInvoice(ParametrFactAbre.Var01TipoDeDocumentoFiscal, ParametrFactAbre.Var03LetraDocmuentoFiscal, "ERROR")
+                EPSONTICKET.CloseInvoice(ParametroFactAbre.Var01TipoDeDocumentoFiscal, ParametroFactAbre.Var03LetraDocmuentoFiscal, "ERROR")
             End If
             Throw New Exception(ex.Message)
         End Try
@@ -378,7 +377,6 @@ Public Class ClsFiscalEPSONTICKET
     ''' "2700"; any other rate goes as "0000". Type "A" uses ImporteNeto as the unit price.
     ''' </summary>
     Private Sub ImprimirItem(L As Object)
-        Dim strPrecio As String = ""
         Dim DescripcionItem As String = ""
         Dim importeUnit As Decimal
         Dim FlagExentoOGravadoTicket As String = ""
@@ -454,49 +452,48 @@ Public Class ClsFiscalEPSONTICKET
     ''' "1250".
     ''' </summary>
     Private Function ArmarStringImporte(importe As Decimal, cantDecimales As Integer) As String
-        Dim estr, entero, decim As String
-        Dim num As Decimal
-        num = Math.Round(Math.Abs(importe), cantDecimales)
-        entero = Math.Truncate(num).ToString
-        decim = (Math.Round(num, cantDecimales) - Math.Truncate(num)).ToString
+        Dim entero, decim As String
+        Dim importeAbs As Decimal
+        importeAbs = Math.Round(Math.Abs(importe), cantDecimales)
+        entero = Math.Truncate(importeAbs).ToString
+        decim = (Math.Round(importeAbs, cantDecimales) - Math.Truncate(importeAbs)).ToString
         ' Keeps only the digits after the culture's decimal separator. Trailing zeros dropped by
         ' ToString are padded back below.
-        decim = decim.Substring(decim.IndexOf(separadoDecimal) + 1)
+        decim = decim.Substring(decim.IndexOf(separadorDecimal) + 1)
 
         If (decim.Length < cantDecimales) Then
-            Dim lng As Integer = decim.Length
-            For j As Integer = 1 To (cantDecimales - lng)
+            Dim largo As Integer = decim.Length
+            For j As Integer = 1 To (cantDecimales - largo)
                 decim = decim + "0"
             Next
         End If
 
-        estr = entero + decim
-        Return estr
+        Return entero + decim
     End Function
 
     ''' <summary>
     ''' Compares the unrounded line amounts (price × quantity, net for "A") in total with their
-    ''' per-line rounded sum in totalSinRedondeo. A gap within tolerance is printed as an "ajuste
+    ''' per-line rounded sum in totalRedondeado. A gap within tolerance is printed as an "ajuste
     ''' redondeo" line; a larger gap throws.
     ''' </summary>
     Private Sub AgregaRedondeo()
         Dim impFis As List(Of ClsFiscal.ImpFiscal) = New List(Of ClsFiscal.ImpFiscal)
         For Each lin In clsFis.lstLineasFactura
-            Dim fil As New ClsFiscal.ImpFiscal
-            fil.Importe = IIf(clsFis.getFactura.tipo = "A", lin.ImporteNeto, lin.v_PrecioBonificado) * lin.cantidad
-            fil.Iva = lin.iva
-            impFis.Add(fil)
+            Dim fila As New ClsFiscal.ImpFiscal
+            fila.Importe = IIf(clsFis.getFactura.tipo = "A", lin.ImporteNeto, lin.v_PrecioBonificado) * lin.cantidad
+            fila.Iva = lin.iva
+            impFis.Add(fila)
         Next
         Dim total As Decimal = impFis.Sum(Function(l) l.Importe)
-        Dim totalSinRedondeo As Decimal = impFis.Sum(Function(l) l.ImporteRedond(clsFis.cantDecimales))
+        Dim totalRedondeado As Decimal = impFis.Sum(Function(l) l.ImporteRedond(clsFis.cantDecimales))
         ' The default is "0.02". A non-numeric value fails IsNumeric, so any nonzero difference
         ' then throws.
         Dim tolerancia = parametro.GetValor("TOLERANCIA AJUSTE CONTABLE", "0.02", "Margen de tolerancia aceptada como diferencia en un asiento contable. Se registrará una ajuste por el valor.", ClsEnumerados.Acceso.General, "SISTEMA")
         ' The difference is rounded to the amount decimals. With 2 decimals, a gap of 0.004
         ' becomes 0 and no line is printed; 0.01 against a tolerance of 0.02 prints a 0.01
         ' adjustment.
-        Dim Monto As Decimal = Math.Round(Math.Abs(total - totalSinRedondeo), clsFis.cantDecimales)
-        AjusteRedondeo = If(total > totalSinRedondeo, Monto, -Monto)
+        Dim Monto As Decimal = Math.Round(Math.Abs(total - totalRedondeado), clsFis.cantDecimales)
+        AjusteRedondeo = If(total > totalRedondeado, Monto, -Monto)
         If Monto > 0 Then
             If IsNumeric(tolerancia) AndAlso Monto <= tolerancia Then
                 'Si la Diferencia esta dentro de la Tolerancia (se toma el valor absoluto para que siempre se evalue como numero positivo)
@@ -504,13 +501,13 @@ Public Class ClsFiscalEPSONTICKET
                 If clsFis.getFactura.tipo = "T" Then
                     With EPSONTICKET
                         ' "R" when the unrounded total is larger, "D" otherwise.
-                        If Not (.SendTicketPayment("ajuste redondeo", ArmarStringImporte(Monto, clsFis.cantDecimales), IIf(total > totalSinRedondeo, "R", "D"))) Then
+                        If Not (.SendTicketPayment("ajuste redondeo", ArmarStringImporte(Monto, clsFis.cantDecimales), IIf(total > totalRedondeado, "R", "D"))) Then
                             Throw New Exception("Error al imprimir la línea de Ajuste por Redondeo.")
                         End If
                     End With
                 Else
                     With EPSONTICKET
-                        If Not (.SendInvoicePayment("ajuste redondeo", ArmarStringImporte(Monto, clsFis.cantDecimales), IIf(total > totalSinRedondeo, "R", "D"))) Then
+                        If Not (.SendInvoicePayment("ajuste redondeo", ArmarStringImporte(Monto, clsFis.cantDecimales), IIf(total > totalRedondeado, "R", "D"))) Then
                             Throw New Exception("Error al imprimir la línea de Ajuste por Redondeo.")
                         End If
                     End With

@@ -109,9 +109,9 @@ Public Class ParametroFACTABRE
       If F.tipo_factura = "NOTA DE CREDITO" AndAlso F.lst_FacturaLinea.Exists(Function(x) x.CredDeb.factura_linea_id > 0) Then
          ' The original invoice comes from the first line whose CredDeb points to an invoice
          ' line, which is one with an id above 0. Without one, Var17 is "-".
-         Dim doc = F.lst_FacturaLinea.Find(Function(x) x.CredDeb.factura_linea_id > 0)
-         Dim do2 = doc.CredDeb.Factura_linea.Factura
-         Var17LineTexto = do2.v_PrefijoTipoNro
+         Dim linea = F.lst_FacturaLinea.Find(Function(x) x.CredDeb.factura_linea_id > 0)
+         Dim FacturaOriginal = linea.CredDeb.Factura_linea.Factura
+         Var17LineTexto = FacturaOriginal.v_PrefijoTipoNro
       Else
          Var17LineTexto = "-"
       End If

@@ -326,14 +326,12 @@ Public Class factura_electronica
         Dim sumaImpar, sumaPar As Integer
         sumaImpar = SumarImpares(codigo)
 
-        Dim sumaCuadruplica As Integer = 3 * sumaImpar
+        Dim tripleImpar As Integer = 3 * sumaImpar
 
         sumaPar = SumarPares(codigo)
-        Dim suma As Integer = sumaCuadruplica + sumaPar
+        Dim suma As Integer = tripleImpar + sumaPar
 
-        Dim digitoVerif As Integer = BuscarDigitoVerificador(suma)
-
-        Return digitoVerif
+        Return BuscarDigitoVerificador(suma)
     End Function
     Private Function SumarImpares(codigo As String) As Integer
         Dim suma As Integer = 0
@@ -476,11 +474,10 @@ Public Class factura_electronica
         End Get
     End Property
     Public Function FormatoFecha(fechaString As String) As Date
-        Dim Resultado As Date, ResultadoBool As Boolean
+        Dim Resultado As Date
         ' Accepts only eight-digit year-month-day text. Null, empty or any other format makes the
         ' result Nothing, which for Date is Date.MinValue rather than an error.
-        ResultadoBool = Date.TryParseExact(fechaString, "yyyyMMdd", Nothing, DateTimeStyles.None, Resultado)
-        If ResultadoBool Then Return Resultado
+        If Date.TryParseExact(fechaString, "yyyyMMdd", Nothing, DateTimeStyles.None, Resultado) Then Return Resultado
         Return Nothing
     End Function 'FormatoFecha
     ''' <summary>
@@ -491,14 +488,14 @@ Public Class factura_electronica
     Public Sub SetFechaVtoPago(nuevaFecha As Date)
         ' Written in the same yyyyMMdd layout FormatoFecha parses, so fe_FchVtoPago reads the new
         ' value back.
-        Dim strNuevaFecha = String.Format("{0:yyyyMMdd}", nuevaFecha)
+        Dim nuevaFechaString = String.Format("{0:yyyyMMdd}", nuevaFecha)
         If vRespuestaCaeCargada Then
             If (Not FECAERequest Is Nothing) Then
-                _FECAERequest.FeDetReq(0).FchVtoPago = strNuevaFecha
+                _FECAERequest.FeDetReq(0).FchVtoPago = nuevaFechaString
             End If
         Else
             If (Not FECompConsResponse Is Nothing) Then
-                _FECompConsResponse.FchVtoPago = strNuevaFecha
+                _FECompConsResponse.FchVtoPago = nuevaFechaString
             End If
         End If
 

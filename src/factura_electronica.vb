@@ -352,14 +352,11 @@ Public Class factura_electronica
     ''' Example: "123" gives 3*(1+3) + 2 = 14, so the digit is 6. An empty code gives 0.
     ''' </summary>
     Public Function GenerarCodigoVerificador(codigo As String) As Integer
-        Dim res As Integer
-
         Dim suma_impares As Integer = SumarImpares(codigo)
-        Dim x_3 As Integer = 3 * suma_impares
+        Dim triple_impares As Integer = 3 * suma_impares
         Dim suma_pares As Integer = SumarPares(codigo)
-        Dim suma_total As Integer = x_3 + suma_pares
-        res = BuscarDigitoVerificador(suma_total)
-        Return res
+        Dim suma_total As Integer = triple_impares + suma_pares
+        Return BuscarDigitoVerificador(suma_total)
     End Function
 
     Private Function SumarImpares(ByVal codigo As String) As Integer
