@@ -118,24 +118,24 @@ Public Class ClsFiscal
     ''' </summary>
     Public ReadOnly Property getRazonSocial As String
         Get
-            Dim Apellido As String = ""
+            Dim RazonSocial As String = ""
 
             If _Factura IsNot Nothing AndAlso _Factura.vConsumidorFinal AndAlso _Factura.tipo <> "A" Then
                 If _Factura.tipo_factura = "NOTA DE CREDITO" Then
-                    Apellido = "--"
+                    RazonSocial = "--"
                 Else
-                    Apellido = Space(16)
+                    RazonSocial = Space(16)
                 End If
             Else
-                Apellido = Entidad.AyN
+                RazonSocial = Entidad.AyN
             End If
-            If Apellido.Trim.Length = 0 And Me.ptovta.Adicional.getAdicional("RAZONSOCIAL_DEFECTO").Length > 0 Then
-                Apellido = Me.ptovta.Adicional.getAdicional("RAZONSOCIAL_DEFECTO")
+            If RazonSocial.Trim.Length = 0 And Me.ptovta.Adicional.getAdicional("RAZONSOCIAL_DEFECTO").Length > 0 Then
+                RazonSocial = Me.ptovta.Adicional.getAdicional("RAZONSOCIAL_DEFECTO")
             End If
-            If Apellido.Length > 40 Then
-                Return Apellido.Substring(0, 39)
+            If RazonSocial.Length > 40 Then
+                Return RazonSocial.Substring(0, 39)
             Else
-                Return Apellido
+                Return RazonSocial
             End If
         End Get
     End Property
@@ -358,9 +358,8 @@ Public Class ClsFiscal
                 Throw New Exception("Falta configurar la ruta del CERTIFICADO en el punto de venta.")
             End If
         ElseIf PtoVtaFiscal.vEsFiscal Then
-            Dim fiscal
             Try
-                fiscal = oFiscal.Inicializa(PtoVtaFiscal.marca, PtoVtaFiscal.modelo, PtoVtaFiscal.puerto, PtoVtaFiscal.baudios)
+                oFiscal.Inicializa(PtoVtaFiscal.marca, PtoVtaFiscal.modelo, PtoVtaFiscal.puerto, PtoVtaFiscal.baudios)
             Catch ex As Exception
                 Throw New Exception("No se pudo establecer la comunicación con la Impresora Fiscal." & ex.Message)
             End Try
@@ -744,11 +743,11 @@ Public Class ClsFiscal
                 ' later calls find no negatives and leave that bonificacion alone.
                 Dim Negativos = _Factura.lst_FacturaLinea.FindAll(Function(x) x.servicio_id = 1 And x.precio < 0 And x.v_Subtotal <> 0)
                 If Negativos.Count <> 0 Then
-                    Dim suntuario As Decimal
+                    Dim totalDescuentos As Decimal
                     _Factura.lst_FacturaLinea.RemoveAll(Function(x) x.servicio_id = 1 And x.precio < 0)
-                    suntuario = Negativos.Sum(Function(x) x.precio)
-                    Dim lineaConNegativo = _Factura.lst_FacturaLinea.Find(Function(x) x.precio > suntuario)
-                    lineaConNegativo.bonificacion = suntuario * -1
+                    totalDescuentos = Negativos.Sum(Function(x) x.precio)
+                    Dim lineaConNegativo = _Factura.lst_FacturaLinea.Find(Function(x) x.precio > totalDescuentos)
+                    lineaConNegativo.bonificacion = totalDescuentos * -1
                 End If
             End If
 
@@ -983,21 +982,19 @@ Public Class ClsFiscal
     ''' </summary>
     ReadOnly Property vStrFormaPagoInfoCuotas(Optional Moneda As Moneda = Nothing) As String
         Get
-            Dim cFormaPago As String = ""
             Dim cSeparador As String = " | "
-            Dim lstFormaPago As New List(Of String)
+            Dim lstDescCuotas As New List(Of String)
 
             For Each o In Me.lstFormaPagoInfoCuotas(Moneda)
                 If Moneda IsNot Nothing Then
-                    lstFormaPago.Add(o.descripcion & " " & Moneda.v_Base_o_Moneda.simbolo & String.Format("{0:N2}", o.total) & IIf(
+                    lstDescCuotas.Add(o.descripcion & " " & Moneda.v_Base_o_Moneda.simbolo & String.Format("{0:N2}", o.total) & IIf(
                                  Not String.IsNullOrWhiteSpace(o.pago_cuotas), " Cuotas: " & o.pago_cuotas, ""))
                 Else
-                    lstFormaPago.Add(o.descripcion & " " & o.Forma_pago.Moneda.v_Base_o_Moneda.simbolo & String.Format("{0:N2}", o.total) & IIf(
+                    lstDescCuotas.Add(o.descripcion & " " & o.Forma_pago.Moneda.v_Base_o_Moneda.simbolo & String.Format("{0:N2}", o.total) & IIf(
                                  Not String.IsNullOrWhiteSpace(o.pago_cuotas), " Cuotas: " & o.pago_cuotas, ""))
                 End If
             Next
-            cFormaPago = String.Join(cSeparador, lstFormaPago)
-            Return cFormaPago
+            Return String.Join(cSeparador, lstDescCuotas)
         End Get
     End Property
 
@@ -1008,7 +1005,7 @@ Public Class ClsFiscal
     ''' 100.00), or when there are more than six payment groups.
     ''' </summary>
     Public Sub puedeImprimir(Factura As modEntities.factura)
-        Dim SumaBruto As Decimal
+        Dim SumaNeto As Decimal
         Dim SumaDescuentos As Decimal
 
         _Factura = Factura
@@ -1019,7 +1016,7 @@ Public Class ClsFiscal
             If _Factura.tipo_factura = "NOTA DE CREDITO" Then
                 For Each x In Me.lstLineasFactura
                     If x.v_PrecioBonificado < 0 Then
-                        SumaBruto += Math.Round(x.cantidad * x.ImporteNeto, Me.cantDecimales)
+                        SumaNeto += Math.Round(x.cantidad * x.ImporteNeto, Me.cantDecimales)
                     Else
                         SumaDescuentos += Math.Round(x.cantidad * x.ImporteNeto, Me.cantDecimales)
                     End If
@@ -1027,7 +1024,7 @@ Public Class ClsFiscal
             Else
                 For Each x In Me.lstLineasFactura
                     If x.v_PrecioBonificado > 0 Then
-                        SumaBruto += Math.Round(x.cantidad * x.ImporteNeto, Me.cantDecimales)
+                        SumaNeto += Math.Round(x.cantidad * x.ImporteNeto, Me.cantDecimales)
                     Else
                         SumaDescuentos += Math.Round(x.cantidad * x.ImporteNeto, Me.cantDecimales)
                     End If
@@ -1036,10 +1033,10 @@ Public Class ClsFiscal
 
             ' The suntuario total counts as gross, because it is printed later as a percepción and
             ' not as an item.
-            SumaBruto += _Factura.v_TotalSuntuarioNeto
+            SumaNeto += _Factura.v_TotalSuntuarioNeto
 
-            If Math.Round(SumaDescuentos, 2) >= Math.Round(SumaBruto, 2) Then
-                Throw New Exception("La impresora fiscal no admite descuentos con un neto superior al neto de la factura. Intente desde otro punto de venta." & vbCrLf & "Detalle: Total Descuento: " & Math.Round(SumaDescuentos, 2) & " Total Neto: " & Math.Round(SumaBruto, 2))
+            If Math.Round(SumaDescuentos, 2) >= Math.Round(SumaNeto, 2) Then
+                Throw New Exception("La impresora fiscal no admite descuentos con un neto superior al neto de la factura. Intente desde otro punto de venta." & vbCrLf & "Detalle: Total Descuento: " & Math.Round(SumaDescuentos, 2) & " Total Neto: " & Math.Round(SumaNeto, 2))
             End If
             If Me.lstFormaPago.count > 6 Then
                 Throw New Exception("La impresora fiscal sólo admite un maximo de " & 6 & " formas de pago distintas.")
@@ -1099,8 +1096,8 @@ Public Class ClsFiscal
     ''' </summary>
     Private Sub AgregaRedondeo()
         Dim lstImpFiscal As New List(Of ImpFiscal)
-        Dim importe As Decimal
-        Dim valor As Decimal
+        Dim sumaBruto As Decimal
+        Dim sumaBrutoRedond As Decimal
         Dim stolerancia As String
         Dim diferencia As Decimal
 
@@ -1108,16 +1105,16 @@ Public Class ClsFiscal
             lstImpFiscal.Add(New ImpFiscal With {.Importe = l.ImporteNeto, .Iva = l.iva, .Cantidad = l.cantidad})
         Next
 
-        importe = lstImpFiscal.Sum(Function(l) l.Bruto * l.Cantidad)
-        valor = lstImpFiscal.Sum(Function(l) l.BrutoRedond(Me.cantDecimales) * l.Cantidad)
+        sumaBruto = lstImpFiscal.Sum(Function(l) l.Bruto * l.Cantidad)
+        sumaBrutoRedond = lstImpFiscal.Sum(Function(l) l.BrutoRedond(Me.cantDecimales) * l.Cantidad)
         stolerancia = parametro.GetValor("TOLERANCIA AJUSTE CONTABLE", "0.02", "Margen de tolerancia aceptada como diferencia en un asiento contable. Se registrará una ajuste por el valor.", ClsEnumerados.Acceso.Administrador, "SISTEMA")
-        diferencia = Math.Round(Math.Abs(importe - valor), Me.cantDecimales)
+        diferencia = Math.Round(Math.Abs(sumaBruto - sumaBrutoRedond), Me.cantDecimales)
 
         ' No adjustment is printed when the tolerance parameter is not numeric, when the
         ' difference is zero, or when it is above the tolerance (default 0.02). In that last case
         ' the document goes on unadjusted.
         If IsNumeric(stolerancia) AndAlso diferencia > 0 AndAlso Convert.ToDouble(diferencia) <= stolerancia Then
-            If importe > valor Then
+            If sumaBruto > sumaBrutoRedond Then
                 'Genero un recargo por la diferencia
                 If Not oFiscal.Descto_Recargo_General("R", "ajuste redondeo", Me.N2String(diferencia, 0)) Then
                     oFiscal.Cancela_Documento()
@@ -1144,20 +1141,20 @@ Public Class ClsFiscal
                 End If
             ElseIf l.v_PrecioBonificado < 0 Then
                 'Debe imprimirlos luego de las líneas de productos
-                Dim fl As New factura_linea
-                fl.descripcion = l.descripcion
-                fl.cantidad = l.cantidad
+                Dim lineaNegativa As New factura_linea
+                lineaNegativa.descripcion = l.descripcion
+                lineaNegativa.cantidad = l.cantidad
                 ' EPSON on non-A invoices takes the discount as the gross absolute price;
                 ' everywhere else it takes the net unit amount.
                 If Me.ptovta.PtoVtaFiscal.marca = "EPSON" And _Factura.tipo <> "A" Then
-                    fl.precio = Math.Abs(l.v_PrecioBonificado)
+                    lineaNegativa.precio = Math.Abs(l.v_PrecioBonificado)
                 Else
-                    fl.precio = l.ImporteNeto
+                    lineaNegativa.precio = l.ImporteNeto
                 End If
-                fl.iva = l.iva
-                fl.suntuario = l.suntuario
+                lineaNegativa.iva = l.iva
+                lineaNegativa.suntuario = l.suntuario
 
-                lst_negativos.Add(fl)
+                lst_negativos.Add(lineaNegativa)
             End If
             If oFiscal.LIF_ABORTA Then
                 Throw New Exception("Se cancela la operación. Error en " & l.descripcion)
@@ -1206,11 +1203,11 @@ Public Class ClsFiscal
                 End If
             Else
                 'Debe imprimirlos luego de las líneas de productos
-                Dim fl As New recibo_linea
-                fl.descripcion = l.descripcion
-                fl.importe = l.vSubtotal
+                Dim lineaNegativa As New recibo_linea
+                lineaNegativa.descripcion = l.descripcion
+                lineaNegativa.importe = l.vSubtotal
 
-                lst_negativos.Add(fl)
+                lst_negativos.Add(lineaNegativa)
             End If
             If oFiscal.LIF_ABORTA Then
                 Throw New Exception("Se cancela la operación. Error en " & l.descripcion)
@@ -1247,8 +1244,7 @@ Public Class ClsFiscal
         If _Factura IsNot Nothing AndAlso (_Factura.tipo_factura = "VENTA" Or _Factura.tipo_factura = "NOTA DE DEBITO") Then
             For Each p In Me.lstFormaPago
                 If Not p.vuelto Then
-                    Dim descripcion As String = p.descripcion
-                    If Not oFiscal.Forma_Pago(descripcion, N2String(Math.Abs(p.total), 0), "A") Then
+                    If Not oFiscal.Forma_Pago(p.descripcion, N2String(Math.Abs(p.total), 0), "A") Then
                         oFiscal.Cancela_Documento()
                         Throw New Exception("Error al imprimir pago. " & p.descripcion)
                     End If
@@ -1302,16 +1298,16 @@ Public Class ClsFiscal
             ' At most six payment strings fit. A receipt with more than six non-vuelto payments
             ' raises IndexOutOfRangeException; the six-payment check in puedeImprimir covers
             ' invoices only.
-            Dim cuotas(5) As String
+            Dim Pagos(5) As String
             Dim i As Integer
             For Each p In Me.lstFormaPago
                 If Not p.vuelto Then
                     ' "{0:C2}" uses the current culture's currency format.
-                    cuotas(i) = String.Format(p.descripcion & "  {0:C2}", Math.Abs(p.total))
+                    Pagos(i) = String.Format(p.descripcion & "  {0:C2}", Math.Abs(p.total))
                     i += 1
                 End If
             Next
-            If Not oFiscal.Cierra_Documento("", cuotas(0), cuotas(1), cuotas(2), cuotas(3), cuotas(4), cuotas(5)) Then
+            If Not oFiscal.Cierra_Documento("", Pagos(0), Pagos(1), Pagos(2), Pagos(3), Pagos(4), Pagos(5)) Then
                 oFiscal.Cancela_Documento()
                 Throw New Exception("Error al cerrar documento. ")
             End If
@@ -1324,7 +1320,7 @@ Public Class ClsFiscal
     End Sub
 
     Public Sub CierraDocumento()
-        Dim Cerrar = oFiscal.Cierra_IF
+        oFiscal.Cierra_IF()
 
         If Not oFiscal.Cierra_Documento("", "", "", "", "", "", "", "", "") Then
             oFiscal.Cancela_Documento()

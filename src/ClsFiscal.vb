@@ -194,7 +194,7 @@ Public Class ClsFiscal
             Dim cDocumento As String = ""
             If _Factura IsNot Nothing Then
                 If _Factura.tipo = "A" Then
-                    cDocumento = CType(_Factura.Cliente, entidad).cuitOdni
+                    cDocumento = _Factura.Cliente.cuitOdni
                 Else
                     If _Factura.vConsumidorFinal Then
                         ' Aunque estemos en B/S la empresa no quiere facturar a Consumidor Final pero indicando un DNI sino colocamos 0 (cero)
@@ -228,7 +228,7 @@ Public Class ClsFiscal
             If _Factura IsNot Nothing Then
                 ' For type "A" the customer's address is always used. For other types it is
                 ' left blank when the address is empty or the sale is to a consumer final.
-                If Not ((CType(_Factura.Cliente, entidad).domicilio.Trim.Length = 0 Or _Factura.vConsumidorFinal) And Not _Factura.tipo = "A") Then
+                If Not ((_Factura.Cliente.domicilio.Trim.Length = 0 Or _Factura.vConsumidorFinal) And Not _Factura.tipo = "A") Then
                     cDomicilio = Entidad.domicilio.Trim 'Asignamos el domicilio de la entidad
                 End If
             Else
@@ -686,8 +686,7 @@ Public Class ClsFiscal
 
     Public Function TicketNotaCredito(ByVal Factura As factura, ByVal Tipo As String, ByVal NroFactura As String) As String
         puedeImprimir(Factura)
-        Dim fc = New factura()
-        fc = Factura.Clone
+        Dim fc As factura = Factura.Clone
         ' precio, bonificacion, interes and payment amounts change sign, so the credit note's
         ' negative lines print as normal items and payments.
         For Each l In fc.lst_FacturaLinea
@@ -759,24 +758,21 @@ Public Class ClsFiscal
         _Factura = Nothing
         _Remito = Nothing
         _Recibo = Re
-        Dim Comprobante As String = "RC"
-        ImprimirComprobante(Comprobante, "", Re.nro_recibo)
+        ImprimirComprobante("RC", "", Re.nro_recibo)
     End Sub
 
     Public Sub ReciboOficial(ByVal Re As recibo)
         _Factura = Nothing
         _Remito = Nothing
         _Recibo = Re
-        Dim Comprobante As String = "RCX"
-        ImprimirComprobante(Comprobante, "", Re.nro_recibo)
+        ImprimirComprobante("RCX", "", Re.nro_recibo)
     End Sub
 
     Public Function RemitoFiscal(ByVal R As remito) As String
         _Factura = Nothing
         _Recibo = Nothing
         _Remito = R
-        Dim Comprobante As String = "RM"
-        ImprimirComprobante(Comprobante, R.num_remito, R.num_remito, R.num_remito)
+        ImprimirComprobante("RM", R.num_remito, R.num_remito, R.num_remito)
         Return oFiscal.NIF_ULT_REMITO
     End Function
 
@@ -1214,11 +1210,11 @@ Public Class ClsFiscal
     Private Sub AgregaRedondeo()
         Dim ListadoConIva As New List(Of ImpFiscal)
         For Each fl In lstLineasFactura()
-            Dim ilf As New ImpFiscal
-            ilf.Importe = fl.ImporteNeto
-            ilf.Iva = fl.iva
-            ilf.Cantidad = fl.cantidad
-            ListadoConIva.Add(ilf)
+            Dim impLinea As New ImpFiscal
+            impLinea.Importe = fl.ImporteNeto
+            impLinea.Iva = fl.iva
+            impLinea.Cantidad = fl.cantidad
+            ListadoConIva.Add(impLinea)
         Next
 
         'Calculamos:
@@ -1230,9 +1226,9 @@ Public Class ClsFiscal
         ' quantity. Example with 2 decimals: two units with net 10.004 at 21% give a raw gross
         ' of 24.20968 but a rounded gross of 24.20.
         ' The difference rounds to 0.01 and is added as a recharge.
-        Dim nSumaImporteTotFac = Aggregate l In ListadoConIva Into Sum(l.BrutoRedond(cantDecimales) * l.Cantidad) '2)
+        Dim nSumaBrutoRedondTotFac = Aggregate l In ListadoConIva Into Sum(l.BrutoRedond(cantDecimales) * l.Cantidad) '2)
         Dim cToleranciaAju As String = parametro.GetValor("TOLERANCIA AJUSTE CONTABLE", "0.02", "Margen de tolerancia aceptada como diferencia en un asiento contable. Se registrará una ajuste por el valor.", ClsEnumerados.Acceso.Escritura, "SISTEMA")
-        Dim nAjuste As Decimal = Math.Round(Math.Abs(nSumaBrutoTotFac - nSumaImporteTotFac), cantDecimales)
+        Dim nAjuste As Decimal = Math.Round(Math.Abs(nSumaBrutoTotFac - nSumaBrutoRedondTotFac), cantDecimales)
 
 
         ' The adjustment is printed only when it is above zero and no larger than the
@@ -1240,7 +1236,7 @@ Public Class ClsFiscal
         ' printer. A tolerance that is not numeric turns adjustments off entirely.
         If IsNumeric(cToleranciaAju) AndAlso nAjuste > 0 AndAlso nAjuste <= CDbl(cToleranciaAju) Then 'Validación para evitar ajustar con la impresora fiscal lo que debemos ajustar desde ADN.
             'Agrega línea de redondeo:                
-            If nSumaBrutoTotFac > nSumaImporteTotFac Then
+            If nSumaBrutoTotFac > nSumaBrutoRedondTotFac Then
                 ' "R" (recharge) is used when the unrounded gross is larger and "D" (discount)
                 ' when it is smaller, so the printed total moves toward the unrounded sum.
                 If Not oFiscal.Descto_Recargo_General("R", "ajuste redondeo", N2String(nAjuste, 0)) Then
@@ -1266,20 +1262,20 @@ Public Class ClsFiscal
                     Throw New Exception("Error al imprimir linea. " & l.descripcion)
                 End If
             ElseIf l.v_PrecioBonificado < 0 Then
-                Dim lnegat As New factura_linea
-                lnegat.descripcion = l.descripcion
-                lnegat.cantidad = l.cantidad
+                Dim lineaNegativa As New factura_linea
+                lineaNegativa.descripcion = l.descripcion
+                lineaNegativa.cantidad = l.cantidad
                 'En B/C con EPSON toma los negativos en ABS
                 If ptovta.PtoVtaFiscal.marca = "EPSON" And _Factura.tipo <> "A" Then
                     ' For EPSON on non-"A" documents the discount uses the VAT-included
                     ' bonified price. Everywhere else it uses the unit net.
-                    lnegat.precio = Math.Abs(l.v_PrecioBonificado)
+                    lineaNegativa.precio = Math.Abs(l.v_PrecioBonificado)
                 Else
-                    lnegat.precio = l.ImporteNeto
+                    lineaNegativa.precio = l.ImporteNeto
                 End If
-                lnegat.iva = l.iva
-                lnegat.suntuario = l.suntuario
-                lstLineasFinal.Add(lnegat)
+                lineaNegativa.iva = l.iva
+                lineaNegativa.suntuario = l.suntuario
+                lstLineasFinal.Add(lineaNegativa)
             End If
             ' LIF_ABORTA is checked after each line so a printer abort stops the loop at the
             ' first failure.
@@ -1325,10 +1321,10 @@ Public Class ClsFiscal
                     Throw New Exception("Error al imprimir linea. " & l.descripcion)
                 End If
             Else
-                Dim lnegat As New recibo_linea
-                lnegat.descripcion = l.descripcion
-                lnegat.importe = l.vSubtotal
-                lstLineasFinal.Add(lnegat)
+                Dim lineaNegativa As New recibo_linea
+                lineaNegativa.descripcion = l.descripcion
+                lineaNegativa.importe = l.vSubtotal
+                lstLineasFinal.Add(lineaNegativa)
             End If
             If oFiscal.LIF_ABORTA Then
                 Throw New Exception("Se cancela la operación. Error en " & l.descripcion)
