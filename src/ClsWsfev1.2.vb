@@ -84,19 +84,19 @@ Public Class ClsWsfev1
     End Function
 
     Public Function UltimoAutorizado(ptoVta As pto_vta, tipoFactura As String, tipo As String) As Integer
-        Dim lngCbteNro As Integer = 0
+        Dim nroUltimoCbte As Integer = 0
         Dim tipoCbte As Integer = 0
         If String.IsNullOrEmpty(tipoFactura) = False Then
             Dim ResConsultaUltimoVoucher As New wsfev1.FERecuperaLastCbteResponse
             tipoCbte = FeTablas.GetCodigoTipoComprobante(tipoFactura, tipo)
             ' An empty tipoFactura returns 0 without calling the service.
-            lngCbteNro = _wsFev1.FECompUltimoAutorizado(_objFeAuth, ptoVta.nro, tipoCbte).CbteNro
+            nroUltimoCbte = _wsFev1.FECompUltimoAutorizado(_objFeAuth, ptoVta.nro, tipoCbte).CbteNro
         End If
-        Return lngCbteNro
+        Return nroUltimoCbte
     End Function
     Public Function ConsultarComprobantes(ptoVta As pto_vta, codigoCbteTipo As String, comprobanteNro As Integer) As FECompConsultaResponse
-        Dim _objVoucher As New FECompConsultaReq With {.CbteTipo = codigoCbteTipo, .PtoVta = ptoVta.nro, .CbteNro = comprobanteNro}
-        Return _wsFev1.FECompConsultar(_objFeAuth, _objVoucher)
+        Dim req As New FECompConsultaReq With {.CbteTipo = codigoCbteTipo, .PtoVta = ptoVta.nro, .CbteNro = comprobanteNro}
+        Return _wsFev1.FECompConsultar(_objFeAuth, req)
     End Function
     ''' <summary>
     ''' The order matters. The request is built, then checked locally before it is sent, and only an
@@ -123,14 +123,14 @@ Public Class ClsWsfev1
         _objFECAEDetRequest = New wsfev1.FECAEDetRequest()
 
         Try
-            Dim ObjFeReq As New wsfev1.FECAECabRequest
-            Dim DetFacturasReq(0) As wsfev1.FECAEDetRequest 'Una factura en cada QR
+            Dim cabecera As New wsfev1.FECAECabRequest
+            Dim detalle(0) As wsfev1.FECAEDetRequest 'Una factura en cada QR
             Dim nroComprobante As Object
             Dim ultimoVoucher As wsfev1.FERecuperaLastCbteResponse
             Dim concepto As Integer
             Dim esFacturaDeCredito As Boolean = False
 
-            With ObjFeReq
+            With cabecera
                 FacturaAsociada = CargarFacturaAsociada(_factura)
                 Dim codTipoFacturaAsociada = ""
                 If FacturaAsociada.id > 0 Then
@@ -148,7 +148,7 @@ Public Class ClsWsfev1
                     ' For example, with 30 days, issue on day 0 and due on day 9, the due date
                     ' becomes day 30.
                     _factura.tipo = "C" & _factura.tipo
-                    Dim diasVtoFCE = modEntities.parametro.GetValor("DIAS VENCIMIENTO FCE", "30", "Dias minimos de vencimiento para Facturas de Credito Electronica. Si la factura tiene un vencimiento anterior, se coloca este. Si es posterior, queda el de la factura.", CType(2, ClsEnumerados.Acceso), "VENTA")
+                    Dim diasVtoFCE = modEntities.parametro.GetValor("DIAS VENCIMIENTO FCE", "30", "Dias minimos de vencimiento para Facturas de Credito Electronica. Si la factura tiene un vencimiento anterior, se coloca este. Si es posterior, queda el de la factura.", ClsEnumerados.Acceso.Lectura, "VENTA")
                     If IsNumeric(diasVtoFCE) AndAlso CInt(diasVtoFCE) > 0 Then
                         If DateDiff(DateInterval.Day, _factura.fecha, _factura.vencimiento) < diasVtoFCE Then
                             _factura.vencimiento = _factura.fecha.AddDays(CInt(diasVtoFCE))
@@ -185,10 +185,10 @@ Public Class ClsWsfev1
             '//cargo detalle
             With _objFECAEDetRequest
                 .DocTipo = FeTablas.GetCodigoTipoDoc(_factura)
-                Dim _Documento As Long = 0
-                Dim s As String = _iFiscal.getDocumento.Replace("-", "")
-                If IsNumeric(s) Then _Documento = CLng(s)
-                .DocNro = _Documento 'El numero de documento del comprador
+                Dim docNro As Long = 0
+                Dim docSinGuiones As String = _iFiscal.getDocumento.Replace("-", "")
+                If IsNumeric(docSinGuiones) Then docNro = CLng(docSinGuiones)
+                .DocNro = docNro 'El numero de documento del comprador
                 .CbteDesde = nroComprobante
                 .CbteHasta = nroComprobante
                 concepto = 3  'A=1=Producto, B=2=Servicio, C=3=Productos y Servicios 
@@ -226,7 +226,7 @@ Public Class ClsWsfev1
                 .ImpTrib = (Redondear(_factura.v_TotalSuntuario - _factura.v_TotalSuntuarioBonificacion) + Redondear(_factura.lst_FacturaImpuesto.Sum(Function(fi) fi.importe))) * _InvertirTotales
                 .ImpTotal = Redondear(_factura.v_TotalFactura) * _InvertirTotales
                 ' For these codes the whole total goes to ImpNeto and no VAT array is sent.
-                If {"11", "12", "13"}.Contains(ObjFeReq.CbteTipo) Then 'Facturas C
+                If {"11", "12", "13"}.Contains(cabecera.CbteTipo) Then 'Facturas C
                     .ImpTotConc = 0
                     .ImpOpEx = 0
                     .ImpIVA = 0
@@ -244,10 +244,10 @@ Public Class ClsWsfev1
                 .CanMisMonExt = "N"
                 .MonCotizSpecified = True
 
-                If {"2", "3", "7", "8", "12", "13", "52", "53", "202", "203", "207", "208", "212", "213"}.Contains(ObjFeReq.CbteTipo) Then
+                If {"2", "3", "7", "8", "12", "13", "52", "53", "202", "203", "207", "208", "212", "213"}.Contains(cabecera.CbteTipo) Then
                     .CbtesAsoc = CargarArrayComprobanteAsociado() 'NC o ND
                 End If
-                If Not {"11", "12", "13"}.Contains(ObjFeReq.CbteTipo) Then
+                If Not {"11", "12", "13"}.Contains(cabecera.CbteTipo) Then
                     .Iva = CargarArrayIva()
                 End If
                 .Tributos = CargarArrayTributos()
@@ -256,14 +256,14 @@ Public Class ClsWsfev1
                     ' invoice taxes, and validation rejects the request when Tributos does not add up to ImpTrib.
                     .Tributos = If(.Tributos, {}).Concat(CargarArrayImpuestosIIBB()).ToArray()
                 End If
-                If modEntities.afip_tablas.TipoCbteEsFacturaCredito(ObjFeReq.CbteTipo) Then
+                If modEntities.afip_tablas.TipoCbteEsFacturaCredito(cabecera.CbteTipo) Then
                     .Opcionales = CargarArrayDatosOpcionales()
                 End If
-                Const idCondFacturaB = 1 '<--- ANALIZAR si se puede cambiar por "Consumidor Final (B)" del codigo del estado de cta de pagos
+                Const idCondResponsableInscripto = 1 '<--- ANALIZAR si se puede cambiar por "Consumidor Final (B)" del codigo del estado de cta de pagos
                 'Cond IVA Receptor Obligatorio a partir del 15 de junio de 2020
-                Dim iva_aux As String = condicion_iva.GetDescripcionPorAfipId(idCondFacturaB, ClsVariablesSesion.Instancia.getConn)
-                Dim iva_MTX = condicion_iva.GetDescripcionPorAfipId(6, ClsVariablesSesion.Instancia.getConn)
-                Dim iva_PERCEPT = condicion_iva.GetDescripcionPorAfipId(4, ClsVariablesSesion.Instancia.getConn)
+                Dim ivaResponsableInscripto As String = condicion_iva.GetDescripcionPorAfipId(idCondResponsableInscripto, ClsVariablesSesion.Instancia.getConn)
+                Dim ivaMonotributo = condicion_iva.GetDescripcionPorAfipId(6, ClsVariablesSesion.Instancia.getConn)
+                Dim ivaExento = condicion_iva.GetDescripcionPorAfipId(4, ClsVariablesSesion.Instancia.getConn)
                 Dim condIva = _factura.Entidad.CondicionIva
                 ' The entity's own afip_id is used when it is set. Otherwise the entity's iva text
                 ' is matched against the descriptions for afip ids 1, 4 and 6, and anything else
@@ -273,14 +273,14 @@ Public Class ClsWsfev1
                     .CondicionIVAReceptorId = condIva.afip_id
                 Else
                     Select Case _factura.Entidad.iva
-                        Case iva_aux
-                            .CondicionIVAReceptorId = 1 ' iva receptor
-                        Case iva_PERCEPT
+                        Case ivaResponsableInscripto
+                            .CondicionIVAReceptorId = idCondResponsableInscripto ' iva receptor
+                        Case ivaExento
                             .CondicionIVAReceptorId = 4
-                        Case iva_MTX
+                        Case ivaMonotributo
                             .CondicionIVAReceptorId = 6
                         Case Else
-                            .CondicionIVAReceptorId = 5
+                            .CondicionIVAReceptorId = FeTablas.CONDICION_IVA_CONSUMIDOR_FINAL
                     End Select
                 End If
 
@@ -292,10 +292,10 @@ Public Class ClsWsfev1
             ' ImpTotal is not touched here.
             validarTotales(_objFECAEDetRequest) 'Chequeando la diferencia y adds o rest al neto
 
-            DetFacturasReq(0) = _objFECAEDetRequest
+            detalle(0) = _objFECAEDetRequest
             With _objFECAERequest
-                .FeCabReq = ObjFeReq
-                .FeDetReq = DetFacturasReq
+                .FeCabReq = cabecera
+                .FeDetReq = detalle
             End With
         Catch ex As Exception
             Throw New Exception(ex.Message)
@@ -319,19 +319,19 @@ Public Class ClsWsfev1
     End Sub
     Private Function ImporteTotalGravado() As Decimal
         ImporteTotalGravado = 0
-        For Each Linea In _factura.lst_FacturaLinea.FindAll(Function(x) CStr(x.EstadoFila) <> "D").ToList
+        For Each Linea In _factura.lst_FacturaLinea.FindAll(Function(x) x.EstadoFila <> "D").ToList
             ImporteTotalGravado += If(String.IsNullOrWhiteSpace(Linea.vTipoIvaAdic) OrElse Linea.vTipoIvaAdic = "G", Linea.v_SubtotalBruto, 0)
         Next
     End Function
     Private Function ImporteTotalNOGravado() As Decimal
         ImporteTotalNOGravado = 0
-        For Each Linea In _factura.lst_FacturaLinea.FindAll(Function(x) CStr(x.EstadoFila) <> "D").ToList
+        For Each Linea In _factura.lst_FacturaLinea.FindAll(Function(x) x.EstadoFila <> "D").ToList
             ImporteTotalNOGravado += If(Linea.vTipoIvaAdic = "NG", Linea.v_SubtotalBruto, 0)
         Next
     End Function
     Private Function ImporteTotalExento() As Decimal
         ImporteTotalExento = 0
-        For Each Linea In _factura.lst_FacturaLinea.FindAll(Function(x) CStr(x.EstadoFila) <> "D").ToList
+        For Each Linea In _factura.lst_FacturaLinea.FindAll(Function(x) x.EstadoFila <> "D").ToList
             ImporteTotalExento += If(Linea.vTipoIvaAdic = "EX", Linea.v_SubtotalBruto, 0)
         Next
     End Function
@@ -340,17 +340,17 @@ Public Class ClsWsfev1
         ' Lines are grouped by rate and additional VAT type. The base is the subtotal minus VAT
         ' and luxury tax, with their discounts added back.
         Dim vGroupIva = From d In CType(_iFiscal.lstLineasFactura(), IList).Cast(Of Object)
-                        Group d By py = d.iva, tipoIva = d.vTipoIvaAdic Into g = Group
-                        Select py,
+                        Group d By tasa = d.iva, tipoIva = d.vTipoIvaAdic Into g = Group
+                        Select tasa,
                                 tipoIva,
-                                sumaPrecios = g.Sum(Function(x) CDec(x.TotIvaPeso - x.TotIvaBonif)),
+                                impIva = g.Sum(Function(x) CDec(x.TotIvaPeso - x.TotIvaBonif)),
                                 sumaSubTotal = g.Sum(Function(x) CDec(x.v_subtotal - x.TotIvaPeso + x.TotIvaBonif - x.TotSuntuarioPeso + x.TotSuntuarioBonif))
         Dim lstIvas = From Iva In vGroupIva
-                      Let py = Math.Round(Iva.py, 2, MidpointRounding.AwayFromZero)
-                      Select py,
+                      Let tasa = Math.Round(Iva.tasa, 2, MidpointRounding.AwayFromZero)
+                      Select tasa,
                             Iva.tipoIva,
                             sumaSubTotal = Iva.sumaSubTotal * _InvertirTotales,
-                            sumaPrecios = Iva.sumaPrecios * _InvertirTotales
+                            impIva = Iva.impIva * _InvertirTotales
         ' This filter runs after the sign factor. With _InvertirTotales at -1, only groups whose
         ' own subtotal is negative survive. When nothing survives, Iva is Nothing and the base-sum
         ' check is skipped.
@@ -358,13 +358,13 @@ Public Class ClsWsfev1
         Dim vIva(lstIvas.Count - 1) As wsfev1.AlicIva
         Dim iPos As Integer = 0
         For Each iva In lstIvas.ToList
-            Dim c As New wsfev1.AlicIva
-            With c
-                .Id = FeTablas.GetAlicuotaIva(iva.py)
+            Dim alicuotaIva As New wsfev1.AlicIva
+            With alicuotaIva
+                .Id = FeTablas.GetAlicuotaIva(iva.tasa)
                 .BaseImp = Redondear(iva.sumaSubTotal)
-                .Importe = Redondear(iva.sumaPrecios)
+                .Importe = Redondear(iva.impIva)
             End With
-            vIva(iPos) = c
+            vIva(iPos) = alicuotaIva
             iPos += 1
         Next
 
@@ -382,31 +382,29 @@ Public Class ClsWsfev1
             Return Nothing
         End If
         Dim vArrayTributos(0) As wsfev1.Tributo
-        Dim TributoTotal As New wsfev1.Tributo()
+        Dim tributo As New wsfev1.Tributo()
         Dim codSuntuario As String = modEntities.afip_tablas.getCodigo("SUNTUARIO")
         ' A missing afip_tablas code stops the invoice. A non-numeric code makes CShort throw.
         If codSuntuario = "" Then Throw New Exception(String.Format("Falta configurar el código para {0} en la tabla afip_tablas", "SUNTUARIO"))
-        TributoTotal.Id = CShort(codSuntuario)
-        Dim invertir = Redondear(_factura.v_TotalSuntuario - _factura.v_TotalSuntuarioBonificacion) * _InvertirTotales
-        TributoTotal.Importe = invertir
-        TributoTotal.Desc = "Suntuario"
-        vArrayTributos(0) = TributoTotal
+        tributo.Id = CShort(codSuntuario)
+        tributo.Importe = Redondear(_factura.v_TotalSuntuario - _factura.v_TotalSuntuarioBonificacion) * _InvertirTotales
+        tributo.Desc = "Suntuario"
+        vArrayTributos(0) = tributo
         Return vArrayTributos
     End Function
 
     Private Function CargarArrayImpuestosIIBB() As wsfev1.Tributo()
         Dim TributoImpuestos As New List(Of wsfev1.Tributo)
-        For Each ipi In _factura.lst_FacturaImpuesto
-            Dim TributoTotal As New wsfev1.Tributo()
+        For Each item In _factura.lst_FacturaImpuesto
+            Dim tributo As New wsfev1.Tributo()
             ' Every invoice tax is sent under the same perception code.
             Dim codPercepcion As String = modEntities.afip_tablas.getCodigo("PERCEPCION IIBB")
             If codPercepcion = "" Then Throw New Exception(String.Format("Falta configurar el código para {0} en la tabla afip_tablas", "PERCEPCION IIBB"))
-            TributoTotal.Id = CShort(codPercepcion)
-            Dim invertir = Redondear(ipi.importe) * _InvertirTotales
-            TributoTotal.Importe = invertir
-            TributoTotal.Desc = ipi.Impuesto.nombre
-            TributoTotal.Alic = ipi.vAdicPorcentaje
-            TributoImpuestos.Add(TributoTotal)
+            tributo.Id = CShort(codPercepcion)
+            tributo.Importe = Redondear(item.importe) * _InvertirTotales
+            tributo.Desc = item.Impuesto.nombre
+            tributo.Alic = item.vAdicPorcentaje
+            TributoImpuestos.Add(tributo)
         Next
 
         ' Sizing by Count - 1 gives an empty array when the list is empty.
@@ -465,12 +463,12 @@ Public Class ClsWsfev1
         Else
             ' Non-note credit invoices need the first account of the branch entity, and the
             ' process stops when there is none.
-            Dim ec As New entidad_cuenta
-            ec = ClsVariablesSesion.Instancia.Sucursal.Entidad.lstEntidadCuenta.FirstOrDefault
-            If Not ec Is Nothing AndAlso ec.id > 0 Then
+            Dim objEntidadCuenta As New entidad_cuenta
+            objEntidadCuenta = ClsVariablesSesion.Instancia.Sucursal.Entidad.lstEntidadCuenta.FirstOrDefault
+            If Not objEntidadCuenta Is Nothing AndAlso objEntidadCuenta.id > 0 Then
                 DatoOpcional = New wsfev1.Opcional()
                 DatoOpcional.Id = FeTablas.GetOpcionalesFCE("FCE CBU EMISOR")
-                DatoOpcional.Valor = ec.cbu
+                DatoOpcional.Valor = objEntidadCuenta.cbu
                 lstOpcionales.Add(DatoOpcional)
             Else
                 Throw New Exception("Es necesario indicar el CBU para hacer FCredito Electronica insertando en la tabla entidad_cuenta con el entidad_id de la sucursal")
@@ -584,14 +582,14 @@ Public Class ClsWsfev1
             ' XML to the Desktop, named after nro_factura, and then throws. The invoice is
             ' therefore never updated with CAE data.
             If _objFECAEResponse.Errors IsNot Nothing OrElse _objFECAEResponse.FeCabResp.Resultado = "R" Then
-                Dim xmlSerializer As New Xml.Serialization.XmlSerializer(_objFECAERequest.GetType())
-                Dim xmlSerializer2 As New Xml.Serialization.XmlSerializer(_objFECAEResponse.GetType())
+                Dim serializadorRequest As New Xml.Serialization.XmlSerializer(_objFECAERequest.GetType())
+                Dim serializadorResponse As New Xml.Serialization.XmlSerializer(_objFECAEResponse.GetType())
                 Dim writer As New StreamWriter(My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & _factura.nro_factura & " - wsfe_FERequest.xml")
-                xmlSerializer.Serialize(writer, _objFECAERequest)
+                serializadorRequest.Serialize(writer, _objFECAERequest)
                 writer.Close()
-                Dim writer2 As New StreamWriter(My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & _factura.nro_factura & " - wsfe_FEResponse.xml")
-                xmlSerializer2.Serialize(writer2, _objFECAEResponse)
-                writer2.Close()
+                Dim writerRta As New StreamWriter(My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & _factura.nro_factura & " - wsfe_FEResponse.xml")
+                serializadorResponse.Serialize(writerRta, _objFECAEResponse)
+                writerRta.Close()
 
                 Throw New Exception("Error en el comprobante, se generaron archivos de los errores en el Escritorio.")
             End If
@@ -612,12 +610,12 @@ Public Class ClsWsfev1
             Dim PtoVta As Integer = _objFECAERequest.FeCabReq.PtoVta
 
             ' The number saved is the one ARCA authorized for the detail that was sent.
-            Dim NrodeCBTE As Integer = _objFECAEResponse.FeDetResp(0).CbteDesde
+            Dim nroCbte As Integer = _objFECAEResponse.FeDetResp(0).CbteDesde
 
             Dim tipoCbte As Integer = _objFECAERequest.FeCabReq.CbteTipo
             Dim fechaProceso As String = _objFECAEResponse.FeCabResp.FchProceso
             ' Nothing keeps the current _factura.
-            ActuallizarFacturaConDatosFE(Nothing, strRequestJson, strResponseJson, CAE, CAEFchVto, PtoVta, NrodeCBTE, fechaProceso, tipoCbte)
+            ActuallizarFacturaConDatosFE(Nothing, strRequestJson, strResponseJson, CAE, CAEFchVto, PtoVta, nroCbte, fechaProceso, tipoCbte)
 
         Catch ex As Exception
             Throw New Exception(ex.Message)

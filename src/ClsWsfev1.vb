@@ -82,7 +82,7 @@ Public Class ClsWsfev1
     Public Property ErrorUltimoAutorizado As String
     Public Function UltimoAutorizado(ptoVta As pto_vta, tipoFactura As String, tipo As String) As Integer
         Dim cbteTipo As Integer = 0
-        Dim resutl As Integer = 0
+        Dim nroUltimoCbte As Integer = 0
         ' Returns 0 for an empty type, a missing answer or any error. ErrorUltimoAutorizado tells
         ' a failure apart from a real 0, and it stays Nothing for an empty type.
         ErrorUltimoAutorizado = Nothing
@@ -99,12 +99,12 @@ Public Class ClsWsfev1
                 If resp.Errors IsNot Nothing AndAlso resp.Errors.Length > 0 Then
                     ErrorUltimoAutorizado = String.Join(vbCrLf, resp.Errors.Select(Function(x) x.Code & " - " & x.Msg).ToArray())
                 Else
-                    resutl = resp.CbteNro
+                    nroUltimoCbte = resp.CbteNro
                 End If
             End If
         End If
 
-        Return resutl
+        Return nroUltimoCbte
 
     End Function
 
@@ -169,16 +169,16 @@ Public Class ClsWsfev1
 
                 'Inicializamos la factura electronica si existe la factura asociada es necesario para saber los datos si es factura de credito (mipyme)
 
-                Dim MiPyme_FeSeguroDeposito As String = ""
+                Dim codTipoFacturaAsociada As String = ""
                 If FacturaAsociada.id > 0 Then
                     _feFacAsoc = New factura_electronica(FacturaAsociada)
-                    MiPyme_FeSeguroDeposito = _feFacAsoc.fe_CodigoTipoComprobante
+                    codTipoFacturaAsociada = _feFacAsoc.fe_CodigoTipoComprobante
                 Else
                     _feFacAsoc = Nothing
                 End If
 
                 'Obtengo el codigo del tipo de comprobante de la tabla afip_tablas, según el texto del comprobante
-                .CbteTipo = FeTablas.GetCodigoTipoComprobante(_factura, MiPyme_FeSeguroDeposito)
+                .CbteTipo = FeTablas.GetCodigoTipoComprobante(_factura, codTipoFacturaAsociada)
 
                 esFacturaCredito = afip_tablas.TipoCbteEsFacturaCredito(.CbteTipo)
 
@@ -232,8 +232,8 @@ Public Class ClsWsfev1
                 'Obtengo el codigo del tipo de documento de la tabla afip_tablas, según el texto del documento
                 Dim docNro As Long = 0
                 ' Hyphens are stripped. Any other non-numeric document leaves DocNro at 0.
-                Dim regexDocNro As String = Me._iFiscal.getDocumento.Replace("-", "")
-                If IsNumeric(regexDocNro) Then docNro = CLng(regexDocNro)
+                Dim docSinGuiones As String = Me._iFiscal.getDocumento.Replace("-", "")
+                If IsNumeric(docSinGuiones) Then docNro = CLng(docSinGuiones)
                 .DocNro = docNro
 
                 .CbteDesde = cbte_nro   'Numeramos desde
@@ -398,30 +398,30 @@ Public Class ClsWsfev1
         ' Groups lines by VAT rate and VAT type. The base per group is the subtotal minus VAT and
         ' suntuario, with their discounts added back. The rate is rounded half away from zero,
         ' unlike Redondear.
-        Dim fiscalporalic = From obj In CType(_iFiscal.lstLineasFactura, IList).Cast(Of Object)()
+        Dim ivaPorAlicuota = From obj In CType(_iFiscal.lstLineasFactura, IList).Cast(Of Object)()
                             Group By obj.iva, obj.vTipoIvaAdic Into Group, impIva = Sum(CDec(obj.TotIvaPeso - obj.TotIvaBonif)), Importe = Sum(CDec(obj.v_subtotal - obj.TotIvaPeso + obj.TotIvaBonif - obj.TotSuntuarioPeso + obj.TotSuntuarioBonif))
                             Select iva = Math.Round(Group.First().iva, 2, MidpointRounding.AwayFromZero), vTipoIvaAdic, impIva = impIva * _InvertirTotales, Importe = Importe * _InvertirTotales
 
         ' Only taxed ("G") groups whose base is positive after the sign is applied are reported.
-        Dim iFiscalArrayList = (From f In fiscalporalic
+        Dim gruposIva = (From f In ivaPorAlicuota
                                 Where f.Importe > 0 AndAlso f.vTipoIvaAdic = "G").ToList()
 
         ' With no groups this declares an empty array, but Nothing is returned, so the request
         ' carries no Iva element.
-        Dim iFiscalArray(iFiscalArrayList.Count - 1) As wsfev1.AlicIva
-        Dim fa As Integer = 0
-        For Each imp In iFiscalArrayList
+        Dim arrayIva(gruposIva.Count - 1) As wsfev1.AlicIva
+        Dim pos As Integer = 0
+        For Each imp In gruposIva
 
-            Dim i = New wsfev1.AlicIva()
-            i.Id = FeTablas.GetAlicuotaIva(imp.iva)
-            i.BaseImp = Redondear(imp.Importe)
-            i.Importe = Redondear(imp.impIva)
-            iFiscalArray(fa) = i
+            Dim alicuota = New wsfev1.AlicIva()
+            alicuota.Id = FeTablas.GetAlicuotaIva(imp.iva)
+            alicuota.BaseImp = Redondear(imp.Importe)
+            alicuota.Importe = Redondear(imp.impIva)
+            arrayIva(pos) = alicuota
 
-            fa += 1
+            pos += 1
         Next
 
-        Return If(iFiscalArrayList.Count > 0, iFiscalArray, Nothing)
+        Return If(gruposIva.Count > 0, arrayIva, Nothing)
     End Function
     Private Function CargarArrayTributos() As wsfev1.Tributo()
         If _factura.v_TotalSuntuario <> 0 Then
@@ -441,7 +441,7 @@ Public Class ClsWsfev1
         End If
     End Function
     Private Function CargarArrayImpuestosIIBB() As wsfev1.Tributo()
-        Dim auxListarrayTributos = New List(Of Tributo)
+        Dim listaTributos = New List(Of Tributo)
         For Each item As factura_impuesto In _factura.lst_FacturaImpuesto
 
             Dim tributo As New wsfev1.Tributo
@@ -452,34 +452,34 @@ Public Class ClsWsfev1
             tributo.Desc = item.Impuesto.nombre 'Descripcion del impuesto (IBB)
             tributo.Alic = item.vAdicPorcentaje
 
-            auxListarrayTributos.Add(tributo)
+            listaTributos.Add(tributo)
         Next
 
         ' The caller runs this only when the invoice has taxes, so the array has at least one
         ' element.
-        Dim auxarrayTributos = New wsfev1.Tributo(auxListarrayTributos.Count - 1) {}
+        Dim arrayTributos = New wsfev1.Tributo(listaTributos.Count - 1) {}
         Dim i As Integer = 0
-        For Each imp In auxListarrayTributos
-            auxarrayTributos(i) = imp
+        For Each imp In listaTributos
+            arrayTributos(i) = imp
             i += 1
         Next
 
-        Return auxarrayTributos
+        Return arrayTributos
     End Function
 
     Private Function CargarArrayComprobanteAsociado() As wsfev1.CbteAsoc()
-        Dim arrrayCbteAsoc As CbteAsoc()
+        Dim arrayCbteAsoc As CbteAsoc()
         If FacturaAsociada IsNot Nothing AndAlso FacturaAsociada.id > 0 AndAlso _feFacAsoc IsNot Nothing Then
             'Creamos primero el comprobante asociado, y luego devolvemos el array con el comprobante
             Dim auxArrayCbteAsoc(0) As wsfev1.CbteAsoc
             Dim ca As CbteAsoc = New CbteAsoc
             With FacturaAsociada
                 Dim cuit As Long = 0
-                Dim regexCuit As String = .Pto_vta.Sucursal.Empresa.cuit.Replace("-", "") 'Obtenemos el cuit sin las barras
+                Dim cuitEmisor As String = .Pto_vta.Sucursal.Empresa.cuit.Replace("-", "") 'Obtenemos el cuit sin las barras
                 ' Cuit is set only when the company's cuit, without hyphens, is a non-empty
                 ' number.
-                If regexCuit.Length <> 0 AndAlso IsNumeric(regexCuit) Then
-                    cuit = CLng(regexCuit)
+                If cuitEmisor.Length <> 0 AndAlso IsNumeric(cuitEmisor) Then
+                    cuit = CLng(cuitEmisor)
                     ca.Cuit = cuit
                 End If
                 ca.PtoVta = .Pto_vta.nro
@@ -491,21 +491,21 @@ Public Class ClsWsfev1
                 ca.CbteFch = fechaAsoc
             End With
             auxArrayCbteAsoc(0) = ca
-            arrrayCbteAsoc = auxArrayCbteAsoc
+            arrayCbteAsoc = auxArrayCbteAsoc
         Else
-            arrrayCbteAsoc = Nothing
+            arrayCbteAsoc = Nothing
         End If
-        Return arrrayCbteAsoc
+        Return arrayCbteAsoc
     End Function
     Private Function CargarArrayDatosOpcionales() As wsfev1.Opcional()
         Dim opcional As wsfev1.Opcional
-        Dim auxObjOpcional = New List(Of Opcional)
+        Dim lstOpcionales = New List(Of Opcional)
 
 
         opcional = New Opcional
         opcional.Id = FeTablas.GetOpcionalesFCE("FCE REF COMERCIAL")
         opcional.Valor = CStr(_factura.id)
-        auxObjOpcional.Add(opcional)
+        lstOpcionales.Add(opcional)
 
         ' Credit and debit notes carry only the reference and the cancellation flag ("S" or "N").
         ' Invoices carry the reference, CBU, alias and transmission instead.
@@ -516,7 +516,7 @@ Public Class ClsWsfev1
             If _factura.vFCEAnulacionAdic = True Then
                 opcional.Valor = "S"
             End If
-            auxObjOpcional.Add(opcional)
+            lstOpcionales.Add(opcional)
         Else
             Dim objEntidadCuenta As New entidad_cuenta
             ' The CBU comes from the first account of the session branch's entity. Without one, a
@@ -527,7 +527,7 @@ Public Class ClsWsfev1
                 opcional = New Opcional
                 opcional.Id = FeTablas.GetOpcionalesFCE("FCE CBU EMISOR")
                 opcional.Valor = objEntidadCuenta.cbu
-                auxObjOpcional.Add(opcional)
+                lstOpcionales.Add(opcional)
             Else
                 Throw New Exception("Es necesario indicar el CBU para hacer FCredito Electronica insertando en la tabla entidad_cuenta con el entidad_id de la sucursal")
             End If
@@ -538,27 +538,27 @@ Public Class ClsWsfev1
             ' The alias is at most the first 20 characters of the brand, with spaces turned into
             ' dashes and padding with dashes to at least 6. Example: a 3-character brand is padded
             ' to 6.
-            Dim len As Integer = Math.Min(20, ClsVariablesSesion.Instancia.Empresa.marca.Length)
-            Dim minlen As Integer = Math.Max(len, 6)
-            opcional.Valor = CerosAIzq(ClsVariablesSesion.Instancia.Empresa.marca.Substring(0, len).Replace(" ", "-"), minlen, "-", False)
-            auxObjOpcional.Add(opcional)
+            Dim largoAlias As Integer = Math.Min(20, ClsVariablesSesion.Instancia.Empresa.marca.Length)
+            Dim largoRelleno As Integer = Math.Max(largoAlias, 6)
+            opcional.Valor = CerosAIzq(ClsVariablesSesion.Instancia.Empresa.marca.Substring(0, largoAlias).Replace(" ", "-"), largoRelleno, "-", False)
+            lstOpcionales.Add(opcional)
 
             opcional = New wsfev1.Opcional
             opcional.Id = CStr(27)
             opcional.Valor = FeTablas.GetOpcionalesStringFCE("FCE TRANSMISION")
-            auxObjOpcional.Add(opcional)
+            lstOpcionales.Add(opcional)
         End If
 
 
         ' The list holds at least two entries here, so the array is never empty.
-        Dim auxarrayObjOpcional = New wsfev1.Opcional(auxObjOpcional.Count - 1) {}
+        Dim arrayOpcionales = New wsfev1.Opcional(lstOpcionales.Count - 1) {}
         Dim i As Integer = 0
-        For Each imp In auxObjOpcional
-            auxarrayObjOpcional(i) = imp
+        For Each op In lstOpcionales
+            arrayOpcionales(i) = op
             i += 1
         Next
 
-        Return auxarrayObjOpcional
+        Return arrayOpcionales
     End Function
     ''' <summary>
     ''' Follows the credit/debit link of the first line. Any missing step, or a non-positive id,
@@ -570,9 +570,7 @@ Public Class ClsWsfev1
                              OrElse NC.lst_FacturaLinea.First.CredDeb.Factura_linea Is Nothing _
                              OrElse NC.lst_FacturaLinea.First.CredDeb.Factura_linea.Factura.id <= 0 Then Return Nothing
 
-        Dim objFA As New factura
-        objFA = NC.lst_FacturaLinea.First.CredDeb.Factura_linea.Factura
-        Return objFA
+        Return NC.lst_FacturaLinea.First.CredDeb.Factura_linea.Factura
 
     End Function
     ''' <summary>
@@ -601,11 +599,11 @@ Public Class ClsWsfev1
             Dim TotalTributos As Decimal = 0
 
             If .Iva IsNot Nothing Then
-                Dim dec As Decimal = .Iva.Sum(Function(x) x.BaseImp)
+                Dim totalBaseImp As Decimal = .Iva.Sum(Function(x) x.BaseImp)
                 TotalIva = .Iva.Sum(Function(x) x.Importe)
                 ' This is an exact comparison. validarTotales has already closed gaps up to
                 ' diferenciaAceptada.
-                If dec <> .ImpNeto Then
+                If totalBaseImp <> .ImpNeto Then
                     Throw New Exception("La suma de los campos <BaseImp> en <AlicIva> debe ser igual al valor ingresado en <ImpNeto>.")
                 End If
             End If
@@ -613,7 +611,7 @@ Public Class ClsWsfev1
                 TotalTributos = .Tributos.Sum(Function(x) x.Importe)
             End If
 
-            If CDec(Math.Round(TotalTributos, 2)) <> Math.Round(_objFECAEDetRequest.ImpTrib, 2) Then
+            If Math.Round(TotalTributos, 2) <> Math.Round(_objFECAEDetRequest.ImpTrib, 2) Then
                 Throw New Exception("La suma de los Tributos debe ser igual al valor ingresado en ImpTrib.")
             End If
             Dim suma As Double = .ImpTotConc + .ImpOpEx + .ImpNeto + TotalIva + TotalTributos
@@ -700,17 +698,17 @@ Public Class ClsWsfev1
             If _objFECAEResponse.Errors IsNot Nothing OrElse _objFECAEResponse.FeCabResp.Resultado = "R" Then
                 'Segun recomendación de ARCA creamos archivos de log para Request y Response en el escritorio
 
-                Dim req As XmlSerializer = New XmlSerializer(_objFECAERequest.[GetType]())
-                Dim resp As XmlSerializer = New XmlSerializer(_objFECAEResponse.[GetType]())
+                Dim serializadorRequest As XmlSerializer = New XmlSerializer(_objFECAERequest.[GetType]())
+                Dim serializadorResponse As XmlSerializer = New XmlSerializer(_objFECAEResponse.[GetType]())
 
                 Dim writer As StreamWriter = New StreamWriter(My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & _factura.nro_factura & " - wsfe_FERequest.xml")
 
-                req.Serialize(writer, _objFECAERequest)
+                serializadorRequest.Serialize(writer, _objFECAERequest)
                 writer.Close()
 
                 Dim writerRta As StreamWriter = New StreamWriter(My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & _factura.nro_factura & " - wsfe_FEResponse.xml")
 
-                resp.Serialize(writerRta, _objFECAEResponse)
+                serializadorResponse.Serialize(writerRta, _objFECAEResponse)
                 writerRta.Close()
 
                 ' Internal-service error codes raise ArcaErrorInternoException so availability
@@ -794,8 +792,7 @@ Public Class ClsWsfev1
             If auxArchCertByte Is Nothing Then auxArchCertPath = Me.ObtenerRutaCertificado(PtoVta)
 
             If auxArchCertPath.Length > 0 OrElse (auxArchCertByte IsNot Nothing AndAlso auxArchCertByte.Length > 0) Then
-                Dim laOK As Boolean = Me.Inicializar(CStr(urlWsa), "wsfe", auxArchCertPath, "", "", "", "", "1", auxArchCertByte)
-                If Not laOK Then Throw New Exception(Me.Errmensaje)
+                If Not Me.Inicializar(CStr(urlWsa), "wsfe", auxArchCertPath, "", "", "", "", "1", auxArchCertByte) Then Throw New Exception(Me.Errmensaje)
             Else
                 Throw New Exception("Falta configurar el CERTIFICADO en la empresa o punto de venta.")
             End If

@@ -96,7 +96,7 @@ Public Class ClsWsmtxca
     Dim tIva_Array() As wsmtxcaServicio.SubtotalIVAType
     Dim tOtrosTributos_Array() As wsmtxcaServicio.OtroTributoType
 
-    Dim varImpNeto_Acum As Decimal
+    Dim varImpIva_Acum As Decimal
     Dim varConcepto As Integer
 
     Dim varImporteTotal As Decimal
@@ -197,7 +197,7 @@ Public Class ClsWsmtxca
       'Carga el detalle de la factura
       ReDim detalleArray(i - 1)
 
-      Dim j1 As Integer = 0
+      Dim pos As Integer = 0
 
       For Each lineaF In _iFiscal.lstLineasFactura
 
@@ -266,8 +266,8 @@ Public Class ClsWsmtxca
 
           End With
 
-          detalleArray(j1) = detalle
-          j1 += 1
+          detalleArray(pos) = detalle
+          pos += 1
         End If
 
       Next
@@ -277,22 +277,22 @@ Public Class ClsWsmtxca
 
       'Carga de ventas Tipo de IVA e importe
       Dim agrupadoXivaLst = (From d In _iFiscal.lstLineasFactura _
-                             Group d By iva = d.iva Into impNeto = Sum(CDec(d.TotIvaPeso - d.TotIvaBonif)) Where (iva <> 0)).ToList
+                             Group d By iva = d.iva Into impIva = Sum(CDec(d.TotIvaPeso - d.TotIvaBonif)) Where (iva <> 0)).ToList
 
 
       ReDim tIva_Array(agrupadoXivaLst.Count)
 
-      j1 = 0
+      pos = 0
       For Each fila In agrupadoXivaLst
-        varImpNeto_Acum = Redon(fila.impNeto)
+        varImpIva_Acum = Redon(fila.impIva)
 
         Dim tIva = New wsmtxcaServicio.SubtotalIVAType With {
           .codigo = FeTablas.GetAlicuotaIva(Redon(fila.iva)),
-          .importe = varImpNeto_Acum
+          .importe = varImpIva_Acum
           }
 
-        tIva_Array(j1) = tIva
-        j1 += 1
+        tIva_Array(pos) = tIva
+        pos += 1
       Next
 
       ' When every line has rate 0, the VAT subtotal array is not set at all.
@@ -306,7 +306,7 @@ Public Class ClsWsmtxca
                                  Group d By suntuario = d.suntuario Into impSuntuario = Sum(CDec(d.TotSuntuarioPeso)) Where (suntuario <> 0)).ToList
       ReDim tOtrosTributos_Array(agrupadoXsuntLst.Count)
 
-      j1 = 0
+      pos = 0
       For Each fila In agrupadoXsuntLst
         Dim impSuntuario As Integer = Redon(fila.impSuntuario)
 
@@ -315,8 +315,8 @@ Public Class ClsWsmtxca
         .importe = impSuntuario
         }
 
-        tOtrosTributos_Array(j1) = otroTributo
-        j1 += 1
+        tOtrosTributos_Array(pos) = otroTributo
+        pos += 1
       Next
 
       If agrupadoXsuntLst.Count > 0 Then
@@ -365,7 +365,7 @@ Public Class ClsWsmtxca
     Dim consultaRequest As New wsmtxcaServicio.ConsultaUltimoComprobanteAutorizadoRequestType
 
     Dim ListaErrores() As wsmtxcaServicio.CodigoDescripcionType = Nothing
-    Dim fechaRespuesta As New wsmtxcaServicio.CodigoDescripcionType
+    Dim evento As New wsmtxcaServicio.CodigoDescripcionType
 
     consultaRequest.numeroPuntoVenta = ComprobanteCae.numeroPuntoVenta
     consultaRequest.codigoTipoComprobante = ComprobanteCae.codigoTipoComprobante
@@ -376,7 +376,7 @@ Public Class ClsWsmtxca
                                                    ultimoNumComp,
                                                    True,
                                                    ListaErrores,
-                                                   fechaRespuesta
+                                                   evento
                                                   )
 
     ' Muestra Resultados de la Autorización
@@ -405,17 +405,17 @@ Public Class ClsWsmtxca
   ''' </summary>
   Private Function FE_ConsultarComprobanteCae(ByVal nroPtoVta As Integer, ByVal nroComprobante As Integer, ByVal codigoTipoCompro As Integer) As wsmtxcaServicio.ComprobanteType
     Dim wsService As New wsmtxcaServicio.MTXCAService
-    Dim ctrRequest As New wsmtxcaServicio.ConsultaComprobanteRequestType
+    Dim consultaRequest As New wsmtxcaServicio.ConsultaComprobanteRequestType
     Dim comprobante As New wsmtxcaServicio.ComprobanteType()
     Dim ListaErrores() As wsmtxcaServicio.CodigoDescripcionType = Nothing
     Dim observaciones() As wsmtxcaServicio.CodigoDescripcionType = Nothing
-    Dim eventos As New wsmtxcaServicio.CodigoDescripcionType
+    Dim evento As New wsmtxcaServicio.CodigoDescripcionType
 
-    ctrRequest.numeroPuntoVenta = nroPtoVta
-    ctrRequest.numeroComprobante = nroComprobante
-    ctrRequest.codigoTipoComprobante = codigoTipoCompro
+    consultaRequest.numeroPuntoVenta = nroPtoVta
+    consultaRequest.numeroComprobante = nroComprobante
+    consultaRequest.codigoTipoComprobante = codigoTipoCompro
 
-    comprobante = wsService.consultarComprobante(_objAuthType, ctrRequest, observaciones, ListaErrores, eventos)
+    comprobante = wsService.consultarComprobante(_objAuthType, consultaRequest, observaciones, ListaErrores, evento)
 
     ' Muestra Resultados de la Autorización
     Dim mensaje As String = ""
@@ -430,9 +430,9 @@ Public Class ClsWsmtxca
   Private Function FE_ConsultarPuntosVenta() As wsmtxcaServicio.PuntoVentaType()
     Dim wsService As New wsmtxcaServicio.MTXCAService()
     Dim pto As New wsmtxcaServicio.PuntoVentaType()
-    Dim eventos As New wsmtxcaServicio.CodigoDescripcionType()
+    Dim evento As New wsmtxcaServicio.CodigoDescripcionType()
 
-    Dim puntosVenta As wsmtxcaServicio.PuntoVentaType() = wsService.consultarPuntosVenta(_objAuthType, eventos)
+    Dim puntosVenta As wsmtxcaServicio.PuntoVentaType() = wsService.consultarPuntosVenta(_objAuthType, evento)
 
     Return puntosVenta
 
@@ -446,24 +446,24 @@ Public Class ClsWsmtxca
 
     Dim listaObservaciones() As wsmtxcaServicio.CodigoDescripcionType = Nothing
     Dim listaErrores() As wsmtxcaServicio.CodigoDescripcionType = Nothing
-    Dim fechaRespuesta As New wsmtxcaServicio.CodigoDescripcionType
+    Dim evento As New wsmtxcaServicio.CodigoDescripcionType
     Dim Result As wsmtxcaServicio.ResultadoSimpleType
 
 
-    Result = wsService.autorizarComprobante(_objAuthType, ComprobanteCae, ComprobanteCaeResp, listaObservaciones, listaErrores, fechaRespuesta)
+    Result = wsService.autorizarComprobante(_objAuthType, ComprobanteCae, ComprobanteCaeResp, listaObservaciones, listaErrores, evento)
 
 
 
     ' Muestra Resultados de la Autorización
 
-    Dim estadoCAE As Boolean = False
+    Dim rechazado As Boolean = False
     Dim mensaje As String = ""
 
     ' A rejected voucher (R) throws after the message is built. Vouchers authorized with or
     ' without observations are returned.
     If Result = wsmtxcaServicio.ResultadoSimpleType.R Then
       mensaje &= "Comprobante Rechazado."
-      estadoCAE = True
+      rechazado = True
     ElseIf Result = wsmtxcaServicio.ResultadoSimpleType.O Then
       mensaje &= "Comprobante Autorizado con Observaciones."
     Else
@@ -483,7 +483,7 @@ Public Class ClsWsmtxca
     End If
 
 
-    If estadoCAE Then
+    If rechazado Then
       ComprobanteCaeResp = Nothing
       Throw New Exception("Resultado de la Autorización: " & mensaje)
     End If

@@ -107,12 +107,12 @@ Public Class ClsWsmtxca
 
             ' Both checks test whether any line matches, not whether all lines do. Products only
             ' gives 1, services only gives 2, and mixed lines or an empty list leave 3.
-            Dim TodoProducto = _factura.lst_FacturaLinea.Exists(Function(x) x.producto_id > 0 Or x.producto_stk_id > 0)
-            Dim TodoServicio = _factura.lst_FacturaLinea.Exists(Function(x) x.producto_id = 0 And x.producto_stk_id = 0)
+            Dim hayLineasConProducto = _factura.lst_FacturaLinea.Exists(Function(x) x.producto_id > 0 Or x.producto_stk_id > 0)
+            Dim hayLineasSinProducto = _factura.lst_FacturaLinea.Exists(Function(x) x.producto_id = 0 And x.producto_stk_id = 0)
 
-            If TodoProducto And Not TodoServicio Then
+            If hayLineasConProducto And Not hayLineasSinProducto Then
                 conceptoId = 1
-            ElseIf Not TodoProducto And TodoServicio Then
+            ElseIf Not hayLineasConProducto And hayLineasSinProducto Then
                 conceptoId = 2
             End If
 
@@ -239,11 +239,11 @@ Public Class ClsWsmtxca
             ' sum of TotSuntuarioPeso less TotSuntuarioBonif for one suntuario rate.
             Dim Arraytributo(TotalesporSuntuario.Count) As OtroTributoType
             iCount = 0
-            For Each otTributo In TotalesporSuntuario
-                Dim iffipa As New OtroTributoType
-                iffipa.codigo = FeTablas.GetOtrosTributo("", 0)
-                iffipa.importe = Redon(otTributo.imp)
-                Arraytributo(iCount) = iffipa
+            For Each fila In TotalesporSuntuario
+                Dim otroTributo As New OtroTributoType
+                otroTributo.codigo = FeTablas.GetOtrosTributo("", 0)
+                otroTributo.importe = Redon(fila.imp)
+                Arraytributo(iCount) = otroTributo
                 iCount += 1
             Next
 
@@ -281,114 +281,107 @@ Public Class ClsWsmtxca
     Private Function FE_ConsultarUltimoAutorizado(ByRef ComprobanteCae As ComprobanteType) As Long
 
         Dim wsMTXCA As New wsmtxcaServicio.MTXCAService()
-        Dim ultNumerocmp As Long
-        Dim codigoComprobante As Long
+        Dim ultimoNumComp As Long
+        Dim nroComprobante As Long
         Dim ConsultaRequest As New wsmtxcaServicio.ConsultaUltimoComprobanteAutorizadoRequestType()
-        Dim Eventoscmp As wsmtxcaServicio.CodigoDescripcionType()
-        Dim ObserveWs As New wsmtxcaServicio.CodigoDescripcionType
-        Dim Mensajecmp As String
+        Dim errores As wsmtxcaServicio.CodigoDescripcionType()
+        Dim evento As New wsmtxcaServicio.CodigoDescripcionType
+        Dim mensaje As String
 
         ConsultaRequest.numeroPuntoVenta = ComprobanteCae.numeroPuntoVenta
         ConsultaRequest.codigoTipoComprobante = ComprobanteCae.codigoTipoComprobante
 
-        wsMTXCA.consultarUltimoComprobanteAutorizado(_objAuthType, ConsultaRequest, codigoComprobante, True, Eventoscmp, ObserveWs)
+        wsMTXCA.consultarUltimoComprobanteAutorizado(_objAuthType, ConsultaRequest, nroComprobante, True, errores, evento)
 
-        Mensajecmp = ""
+        mensaje = ""
 
-        If Not Eventoscmp Is Nothing Then
-            For Each cmpEvento In Eventoscmp
+        If Not errores Is Nothing Then
+            For Each cmpEvento In errores
                 ' Only the first event decides. Code 1502 there returns 0, so the first voucher
                 ' gets number 1. Any other first event throws with every event listed.
                 If cmpEvento.codigo = "1502" Then
-                    ultNumerocmp = 0
+                    ultimoNumComp = 0
                     Exit For
                 End If
-                Mensajecmp += vbCrLf & vbCrLf & "Errores: " + String.Join(", ", Eventoscmp.Select(Function(x) x.codigo & " " & x.descripcion))
-                Throw New Exception("Resultado de la Autorización: " & Mensajecmp)
+                mensaje += vbCrLf & vbCrLf & "Errores: " + String.Join(", ", errores.Select(Function(x) x.codigo & " " & x.descripcion))
+                Throw New Exception("Resultado de la Autorización: " & mensaje)
             Next
         Else
             ' With no events, the service's output parameter is taken as the last authorized
             ' number.
-            ultNumerocmp = codigoComprobante
+            ultimoNumComp = nroComprobante
         End If
 
-        Return ultNumerocmp
+        Return ultimoNumComp
     End Function
     Private Function FE_ConsultarComprobanteCae(ByVal nroPtoVta As Integer, ByVal nroComprobante As Integer, ByVal codigoTipoCompro As Integer) As wsmtxcaServicio.ComprobanteType
 
         Dim wsMTXCA As New wsmtxcaServicio.MTXCAService()
-        Dim ConsultaCtsCae As New wsmtxcaServicio.ConsultaComprobanteRequestType()
-        Dim ConsultaRta As New wsmtxcaServicio.ComprobanteType()
-        Dim ErrorWs As wsmtxcaServicio.CodigoDescripcionType()
-        Dim Obscmp As wsmtxcaServicio.CodigoDescripcionType()
-        Dim ObserveWs As New wsmtxcaServicio.CodigoDescripcionType
+        Dim consultaRequest As New wsmtxcaServicio.ConsultaComprobanteRequestType()
+        Dim errores As wsmtxcaServicio.CodigoDescripcionType()
+        Dim observaciones As wsmtxcaServicio.CodigoDescripcionType()
+        Dim evento As New wsmtxcaServicio.CodigoDescripcionType
 
-        ConsultaCtsCae.numeroPuntoVenta = nroPtoVta
-        ConsultaCtsCae.numeroComprobante = nroComprobante
-        ConsultaCtsCae.codigoTipoComprobante = codigoTipoCompro
+        consultaRequest.numeroPuntoVenta = nroPtoVta
+        consultaRequest.numeroComprobante = nroComprobante
+        consultaRequest.codigoTipoComprobante = codigoTipoCompro
 
-        ConsultaRta = wsMTXCA.consultarComprobante(_objAuthType, ConsultaCtsCae, Obscmp, ErrorWs, ObserveWs)
-
-        Return ConsultaRta
+        Return wsMTXCA.consultarComprobante(_objAuthType, consultaRequest, observaciones, errores, evento)
 
     End Function
     Private Function FE_ConsultarPuntosVenta() As wsmtxcaServicio.PuntoVentaType()
 
         Dim wsMTXCA As New wsmtxcaServicio.MTXCAService()
-        Dim rta As New wsmtxcaServicio.PuntoVentaType()
-        Dim Errorws As New wsmtxcaServicio.CodigoDescripcionType
-        Dim ptosVta() As wsmtxcaServicio.PuntoVentaType
+        Dim evento As New wsmtxcaServicio.CodigoDescripcionType
 
-        ptosVta = wsMTXCA.consultarPuntosVenta(_objAuthType, Errorws)
-
-        Return ptosVta
+        Return wsMTXCA.consultarPuntosVenta(_objAuthType, evento)
 
     End Function
     Private Function FE_AutorizarComprobanteCae(ByRef ComprobanteCae As ComprobanteType) As wsmtxcaServicio.ComprobanteCAEResponseType
 
         Dim wsMTXCA As New wsmtxcaServicio.MTXCAService()
         Dim ComprobanteCaeResp As New wsmtxcaServicio.ComprobanteCAEResponseType()
-        Dim ErrorWs As wsmtxcaServicio.CodigoDescripcionType()
-        Dim Obscmp As wsmtxcaServicio.CodigoDescripcionType()
-        Dim ObserveWs As New wsmtxcaServicio.CodigoDescripcionType
+        Dim errores As wsmtxcaServicio.CodigoDescripcionType()
+        Dim observaciones As wsmtxcaServicio.CodigoDescripcionType()
+        Dim evento As New wsmtxcaServicio.CodigoDescripcionType
         Dim ResultadoFactura As wsmtxcaServicio.ResultadoSimpleType
-        Dim Mensajecmp As String
+        Dim mensaje As String
 
-        ResultadoFactura = wsMTXCA.autorizarComprobante(_objAuthType, ComprobanteCae, ComprobanteCaeResp, Obscmp, ErrorWs, ObserveWs)
+        ResultadoFactura = wsMTXCA.autorizarComprobante(_objAuthType, ComprobanteCae, ComprobanteCaeResp, observaciones, errores, evento)
 
-        Dim error_cmp As Boolean = False
-        Mensajecmp = ""
+        Dim rechazado As Boolean = False
+        mensaje = ""
 
         ' Only R throws. O and any other result continue, and O only changes the message.
         If ResultadoFactura = ResultadoSimpleType.R Then
-            Mensajecmp += "Comprobante Rechazado."
-            error_cmp = True
+            mensaje += "Comprobante Rechazado."
+            rechazado = True
         ElseIf ResultadoFactura = ResultadoSimpleType.O Then
-            Mensajecmp += "Comprobante Autorizado con Observaciones."
+            mensaje += "Comprobante Autorizado con Observaciones."
         Else
-            Mensajecmp += "Comprobante Autorizado."
+            mensaje += "Comprobante Autorizado."
         End If
 
         If Not ComprobanteCaeResp Is Nothing Then
-            Mensajecmp += vbCrLf & vbCrLf & "Resultados: " & ComprobanteCaeResp.cuit & " " & ComprobanteCaeResp.CAE & " " & ComprobanteCaeResp.numeroComprobante & " " & ComprobanteCaeResp.codigoTipoComprobante
+            mensaje += vbCrLf & vbCrLf & "Resultados: " & ComprobanteCaeResp.cuit & " " & ComprobanteCaeResp.CAE & " " & ComprobanteCaeResp.numeroComprobante & " " & ComprobanteCaeResp.codigoTipoComprobante
         End If
 
-        If Not ErrorWs Is Nothing Then
-            Mensajecmp += vbCrLf & vbCrLf & "Errores: " + String.Join(", ", ErrorWs.Select(Function(x) x.codigo & " " & x.descripcion))
+        If Not errores Is Nothing Then
+            mensaje += vbCrLf & vbCrLf & "Errores: " + String.Join(", ", errores.Select(Function(x) x.codigo & " " & x.descripcion))
 
         End If
 
-        If Not Obscmp Is Nothing Then
-            Mensajecmp += vbCrLf & vbCrLf & "Observaciones: " + String.Join(", ", Obscmp.Select(Function(x) x.codigo & " " & x.descripcion))
+        If Not observaciones Is Nothing Then
+            mensaje += vbCrLf & vbCrLf & "Observaciones: " + String.Join(", ", observaciones.Select(Function(x) x.codigo & " " & x.descripcion))
         End If
 
 
-        If error_cmp Then
+        If rechazado Then
             ComprobanteCaeResp = Nothing
-            Throw New Exception("Resultado de la Autorización: " & Mensajecmp)
+            Throw New Exception("Resultado de la Autorización: " & mensaje)
         Else
             ' This is a modal dialog, so saving waits until the user closes it.
-            MsgBox("Resultado de la Autorización: " & Mensajecmp)
+            MsgBox("Resultado de la Autorización: " & mensaje)
         End If
 
 

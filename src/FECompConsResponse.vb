@@ -13,8 +13,8 @@ Public Class FECompConsResponse
         Get
             ' CbteFch must be in yyyyMMdd form or ParseExact throws FormatException. CStr formats
             ' the date in the current culture's date pattern.
-            Dim x As DateTime = Date.ParseExact(CbteFch, "yyyyMMdd", Nothing)
-            Return CStr(x)
+            Dim fecha As DateTime = Date.ParseExact(CbteFch, "yyyyMMdd", Nothing)
+            Return CStr(fecha)
         End Get
     End Property
 
@@ -47,9 +47,8 @@ Public Class FECompConsResponse
             If Factura IsNot Nothing AndAlso Factura.id > 0 Then
                 Return Factura.vEntidadApeYNom
             Else
-                Dim nCliente As New cliente
                 'Tratamos de cargar el Cliente en el cliente
-                nCliente = cargarCliente(DocNro)
+                Dim nCliente As cliente = cargarCliente(DocNro)
                 If nCliente IsNot Nothing AndAlso nCliente.id > 0 Then
                     Return nCliente.ApeyNom
                 Else

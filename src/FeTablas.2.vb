@@ -110,12 +110,12 @@ Public Class FeTablas
         Return 0
     End Function
     Public Shared Function GetCodigoTipoComprobante(ByVal Tipo_Factura As String, ByVal Tipo As String) As Integer
-        Dim resultAfipTablE = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
+        Dim resultAfipTabla = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
             Function(x As modEntities.afip_tablas) x.nombre.Trim.ToUpper = "COMPROBANTES_VENTAS" AndAlso
                                        x.hasAdicional("tipo_factura", Tipo_Factura) AndAlso
                                        x.hasAdicional("tipo", Tipo))
-        If Not IsNothing(resultAfipTablE) AndAlso IsNumeric(resultAfipTablE.codigo) Then
-            Return CInt(resultAfipTablE.codigo)
+        If Not IsNothing(resultAfipTabla) AndAlso IsNumeric(resultAfipTabla.codigo) Then
+            Return CInt(resultAfipTabla.codigo)
         Else
             Return 0
         End If
@@ -126,20 +126,20 @@ Public Class FeTablas
             ' characters makes Substring throw. CDbl throws on a row that matches the name and
             ' extra fields but has a code that is not numeric.
             If EsFacturaCreditoElectronica(factura) Then
-                Dim resultAfipTablE = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
+                Dim resultAfipTabla = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
                     Function(x As modEntities.afip_tablas) x.nombre.Trim.ToUpper = "COMPROBANTES_VENTAS_FCE" AndAlso
                                                x.hasAdicional("tipo_factura", factura.tipo_factura) AndAlso
                                                x.hasAdicional("tipo", factura.tipo.Substring(1, 1)) AndAlso CDbl(x.codigo) = codigoTipoComprobante)
-                If Not IsNothing(resultAfipTablE) Then
-                    Return resultAfipTablE.getAdicional("tipo")
+                If Not IsNothing(resultAfipTabla) Then
+                    Return resultAfipTabla.getAdicional("tipo")
                 End If
             Else
-                Dim resultAfipTablE = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
+                Dim resultAfipTabla = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
                     Function(x As modEntities.afip_tablas) x.nombre.Trim.ToUpper = "COMPROBANTES_VENTAS" AndAlso
                                                x.hasAdicional("tipo_factura", factura.tipo_factura) AndAlso
                                                x.hasAdicional("tipo", factura.tipo) AndAlso CDbl(x.codigo) = codigoTipoComprobante)
-                If Not IsNothing(resultAfipTablE) Then
-                    Return resultAfipTablE.getAdicional("tipo")
+                If Not IsNothing(resultAfipTabla) Then
+                    Return resultAfipTabla.getAdicional("tipo")
                 End If
             End If
         End If
@@ -198,19 +198,19 @@ Public Class FeTablas
                 Tabla = "COMPROBANTES_VENTAS_FCE"
                 tipo = factura.tipo.Substring(1, 1)
             End If
-            Dim resultAfipTablE = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
+            Dim resultAfipTabla = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
                        Function(x As modEntities.afip_tablas) x.nombre.Trim.ToUpper = Tabla AndAlso
                                        x.hasAdicional("tipo_factura", factura.tipo_factura) AndAlso
                                        x.hasAdicional("tipo", tipo) AndAlso CDbl(x.codigo) = codigoTipoComprobante)
 
-            If Not IsNothing(resultAfipTablE) Then
-                Dim Leyenda As String = resultAfipTablE.vLeyendaTipoFacturaAdic
+            If Not IsNothing(resultAfipTabla) Then
+                Dim Leyenda As String = resultAfipTabla.vLeyendaTipoFacturaAdic
                 If Not String.IsNullOrWhiteSpace(Leyenda) Then Return Leyenda
-                Dim tf As String = resultAfipTablE.getAdicional("TIPO_FACTURA")
-                If tf = "VENTA" Then
+                Dim operacion As String = resultAfipTabla.getAdicional("TIPO_FACTURA")
+                If operacion = "VENTA" Then
                     Return "FACTURA"
                 Else
-                    Return tf
+                    Return operacion
                 End If
             End If
         End If
@@ -232,11 +232,11 @@ Public Class FeTablas
                     Tipo_Documento = _Factura.Entidad.tipo_documento
                 End If
             End If
-            Dim resultAfipTablE = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
+            Dim resultAfipTabla = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
                 Function(x As modEntities.afip_tablas) x.nombre.Trim.ToUpper = "DOCUMENTOS" AndAlso
                                            x.hasAdicional("TIPO_DOCUMENTO", Tipo_Documento))
-            If Not IsNothing(resultAfipTablE) AndAlso IsNumeric(resultAfipTablE.codigo) Then
-                Return CInt(resultAfipTablE.codigo)
+            If Not IsNothing(resultAfipTabla) AndAlso IsNumeric(resultAfipTabla.codigo) Then
+                Return CInt(resultAfipTabla.codigo)
             End If
         End If
         Return 0
@@ -256,11 +256,11 @@ Public Class FeTablas
                     Tipo_Documento = _Factura.Entidad.tipo_documento
                 End If
             End If
-            Dim resultAfipTablE = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
+            Dim resultAfipTabla = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
                 Function(x As modEntities.afip_tablas) x.nombre.Trim.ToUpper = "DOCUMENTOS" AndAlso
                                            x.hasAdicional("TIPO_DOCUMENTO", Tipo_Documento) AndAlso CDbl(x.codigo) = codigoTipoDoc)
-            If Not IsNothing(resultAfipTablE) Then
-                Return resultAfipTablE.descripcion
+            If Not IsNothing(resultAfipTabla) Then
+                Return resultAfipTabla.descripcion
             End If
         End If
         Return ""
@@ -268,21 +268,21 @@ Public Class FeTablas
     Public Shared Function GetCodigoUnidad(ByVal mag As String) As Integer
         ' A blank magnitude falls back to the "UNIDAD" row.
         If String.IsNullOrWhiteSpace(mag) Then mag = "UNIDAD"
-        Dim resultAfipTablE = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
+        Dim resultAfipTabla = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
             Function(x As modEntities.afip_tablas) x.nombre.Trim.ToUpper = "UNIDADES" AndAlso
                                        x.hasAdicional("magnitud", mag))
-        If Not IsNothing(resultAfipTablE) AndAlso IsNumeric(resultAfipTablE.codigo) Then
-            Return CInt(resultAfipTablE.codigo)
+        If Not IsNothing(resultAfipTabla) AndAlso IsNumeric(resultAfipTabla.codigo) Then
+            Return CInt(resultAfipTabla.codigo)
         Else
             Return 0
         End If
     End Function
     Public Shared Function GetDescripcionUnidadMedida(ByVal codigoUnidadMedida As Integer) As String
-        Dim resultAfipTablE = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
+        Dim resultAfipTabla = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
            Function(x As modEntities.afip_tablas) x.nombre.Trim.ToUpper = "UNIDADES" AndAlso
                                       CDbl(x.codigo) = codigoUnidadMedida)
-        If Not IsNothing(resultAfipTablE) Then
-            Return resultAfipTablE.descripcion
+        If Not IsNothing(resultAfipTabla) Then
+            Return resultAfipTabla.descripcion
         Else
             ' A miss gives "SD" here, unlike the other lookups, which give an empty string.
             Return "SD"
@@ -292,13 +292,13 @@ Public Class FeTablas
         ' Ids of zero or less return an empty string without searching. The code is returned as
         ' text, not converted to a number.
         If idMoneda > 0 Then
-            Dim resulAfipTablas = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
+            Dim resultAfipTablas = modEntities.ClsEnumerados.Instancia.lstAfipTablas.Find(
                 Function(x As afip_tablas) x.nombre.Trim.ToUpper = "MONEDAS" AndAlso
                     x.hasAdicional("TABLA", "MONEDA") AndAlso
                     x.hasAdicional("ID", CStr(idMoneda))
                 )
-            If Not IsNothing(resulAfipTablas) Then
-                Return resulAfipTablas.codigo
+            If Not IsNothing(resultAfipTablas) Then
+                Return resultAfipTablas.codigo
             Else
                 Return ""
             End If

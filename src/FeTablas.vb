@@ -103,18 +103,17 @@ Public Class FeTablas
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Shared Function HacerFacturaCreditoElectronica(_factura As factura) As Boolean
-        Dim cl As New cliente
         Dim montoMinimo As Decimal
-        Dim clientAdheridoFCE As Boolean = False
+        Dim clienteAdheridoFCE As Boolean = False
 
         ' Only the exact text "SI" counts as enrolled; the comparison is case-sensitive.
-        clientAdheridoFCE = _factura.Cliente.vCaractAFIPFCE = "SI"
+        clienteAdheridoFCE = _factura.Cliente.vCaractAFIPFCE = "SI"
         ' "100000" is passed as the default when the parameter is read.
         montoMinimo = CDec(parametro.GetValor(parametro.p.AFIP_FCE_FACTURACION_MINIMA, "100000",
                                               "Minimo que impone la AFIP para hacer FCE"))
         ' The absolute value lets negative totals compare by size, and the comparison is strict.
         ' With a minimum of 100000, a total of -150000 qualifies, but exactly 100000 does not.
-        If Math.Abs(_factura.v_TotalFactura) > montoMinimo And clientAdheridoFCE Then
+        If Math.Abs(_factura.v_TotalFactura) > montoMinimo And clienteAdheridoFCE Then
             Return True
         End If
         Return False
@@ -280,17 +279,17 @@ Public Class FeTablas
     Public Shared Function GetOperacionTipoComprobante(factura As factura, codigoTipoComprobante As Int32) As String
         If factura IsNot Nothing Then
             Dim nombreTabla As String = "COMPROBANTES_VENTAS"
-            Dim tipoFactura As String = factura.tipo
+            Dim tipo As String = factura.tipo
             ' This is the same FCE rule as GetLetraTipoComprobante: a different table and the
             ' second character of tipo.
             If EsFacturaCreditoElectronica(factura) Then
 
                 nombreTabla = "COMPROBANTES_VENTAS_FCE"
                 'si es FCE tipo_factura será A ó M y tipo un número
-                tipoFactura = factura.tipo.Substring(1, 1)
+                tipo = factura.tipo.Substring(1, 1)
             End If
 
-            Dim _afip_tabla As afip_tablas = ClsEnumerados.Instancia.lstAfipTablas.Find(Function(x) x.nombre.Trim.ToUpper = nombreTabla AndAlso x.hasAdicional("tipo_factura", factura.tipo_factura) AndAlso x.hasAdicional("tipo", tipoFactura) AndAlso x.codigo = codigoTipoComprobante)
+            Dim _afip_tabla As afip_tablas = ClsEnumerados.Instancia.lstAfipTablas.Find(Function(x) x.nombre.Trim.ToUpper = nombreTabla AndAlso x.hasAdicional("tipo_factura", factura.tipo_factura) AndAlso x.hasAdicional("tipo", tipo) AndAlso x.codigo = codigoTipoComprobante)
             If _afip_tabla IsNot Nothing Then
                 ' A non-blank extra legend on the row takes precedence over the operation name.
                 Dim vLeyendaTipoFacturaAdic As String = _afip_tabla.vLeyendaTipoFacturaAdic
