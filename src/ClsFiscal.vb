@@ -1545,14 +1545,12 @@ Public Class ClsFiscal
                         ' Clearing FeInicializada and the stored time means the next
                         ' ControlarSiTieneFiscal re-initializes at once, with no one-minute
                         ' wait. The message is passed through without the "Arca respondió con
-                        ' errores" prefix only when it matches the full text character for
-                        ' character, including the trailing line breaks. Any change to that
-                        ' text where it is produced must be copied here.
+                        ' errores" prefix only when it is MENSAJE_ARCA_NO_DISPONIBLE.
                         FeInicializada = False
                         setHoraInicializacion(pv.PtoVtaFiscal.pto_vta_id, Nothing)
                         ' Si ARCA no responde se muestra el mensaje tal cual, sin "Arca respondió con errores".
                         ' El resto (errores SOAP/validación del usuario) sigue con el mensaje anterior.
-                        If oFiscalElectronica.ErrorUltimoAutorizado = "ARCA no está respondiendo en este momento. No es un problema de tu sistema." & vbCrLf & vbCrLf & "Si necesitás facturar ya, guardala como Factura Prueba y usá Conciliar cuando ARCA vuelva." & vbCrLf & vbCrLf Then
+                        If oFiscalElectronica.ErrorUltimoAutorizado = ArcaDisponibilidad.MENSAJE_ARCA_NO_DISPONIBLE Then
                             Res.Msg = oFiscalElectronica.ErrorUltimoAutorizado
                         Else
                             Res.Msg = "Arca respondió con errores: " & oFiscalElectronica.ErrorUltimoAutorizado

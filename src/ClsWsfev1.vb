@@ -92,8 +92,7 @@ Public Class ClsWsfev1
             If resp Is Nothing Then
                 ErrorUltimoAutorizado = "Arca no devolvió respuesta al consultar el último comprobante autorizado."
             ElseIf resp.Errors IsNot Nothing AndAlso resp.Errors.Any(Function(x) ArcaDisponibilidad.EsCodigoErrorInterno(x.Code)) Then
-                ErrorUltimoAutorizado = "ARCA no está respondiendo en este momento. No es un problema de tu sistema." & vbCrLf & vbCrLf &
-                                        "Si necesitás facturar ya, guardala como Factura Prueba y usá Conciliar cuando ARCA vuelva." & vbCrLf & vbCrLf
+                ErrorUltimoAutorizado = ArcaDisponibilidad.MENSAJE_ARCA_NO_DISPONIBLE
 
             Else
                 If resp.Errors IsNot Nothing AndAlso resp.Errors.Length > 0 Then
